@@ -1,0 +1,233 @@
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.Civil.DatabaseServices
+Imports WELVIDEX
+
+''' <summary>
+''' Reads one structure once, at construction, and stores its properties as display strings. Later
+''' changes to the drawing are not picked up.
+''' </summary>
+Public Class C3DStructure
+    Property oId As ObjectId = ObjectId.Null
+    Property oSt As [Structure] = Nothing
+
+    Property status As String = ""
+    Property name As String = ""
+    Property nameNet As String = ""
+    Property descripcion As String = ""
+    Property style As String = ""
+    Property ruleset As String = ""
+    Property rulesetOv As String = ""
+    Property rendermat As String = ""
+    Property type As String = ""
+    Property diameterIn As String = ""
+    Property lengthIn As String = ""
+    Property widthIn As String = ""
+    Property height As String = ""
+    Property angle As String = ""
+    Property align As String = ""
+    Property station As String = ""
+    Property offset As String = ""
+    Property refsurface As String = ""
+    Property insNort As String = ""
+    Property insEast As String = ""
+    Property insElev As String = ""
+    Property conPipes As String = ""
+    Property hGLine As String = ""
+    Property eGLine As String = ""
+
+    ''' <summary>
+    ''' Holds every part data field of the structure. These fields are not part of the
+    ''' DameArrayDatos row.
+    ''' </summary>
+    Property pdFields As List(Of PartDataField) = New List(Of PartDataField)
+
+    Sub New(id As ObjectId)
+        oId = id
+        ' ObjectId.GetObject needs an open top transaction on the drawing's database, and the id
+        ' must point to a Structure or the conversion throws.
+        oSt = id.GetObject(OpenMode.ForRead)
+
+        pdFields.AddRange(oSt.PartData.GetAllDataFields())
+
+        ' "1" when the erase status is toggled, otherwise "0".
+        status = If(oSt.IsEraseStatusToggled, "1", "0")
+        name = oSt.Name
+        nameNet = oSt.NetworkName
+        descripcion = oSt.Description
+        style = oSt.StyleName
+        ruleset = oSt.RuleSetStyleName
+        rulesetOv = If(oSt.OverrideRuleSet, "Si", "No")
+        rendermat = oSt.Color.ToString()
+        type = oSt.PartType
+        ' Multiplies by 1000 and adds "mm"; for example 0.05 becomes "50.000mm" and 0.008 becomes
+        ' "08.000mm", since the format keeps at least two integer digits.
+        diameterIn = (oSt.InnerDiameterOrWidth * 1000).ToString("##00.000") & "mm"
+        lengthIn = diameterIn
+        widthIn = diameterIn
+        height = diameterIn
+        angle = oSt.Rotation.RadToGra().ToString("00.0000") & " (d)"
+        align = angle
+        station = angle
+        offset = angle
+        refsurface = oSt.RefSurfaceName
+        insNort = oSt.Northing.ToString("#0.0000") & "m"
+        insEast = oSt.Easting.ToString("#0.0000") & "m"
+        insElev = oSt.RimElevation.ToString("#0.000") & "m"
+        conPipes = oSt.ConnectedPipesCount
+        hGLine = "0.000m"
+        eGLine = "0.000m"
+    End Sub
+
+    ''' <summary>
+    ''' Returns 23 values in a fixed order that any column headings must follow. nameNet, the ids
+    ''' and pdFields are not included.
+    ''' </summary>
+    Function DameArrayDatos() As String()
+        Dim pStruct As New List(Of String)
+
+        pStruct.Add(status)
+        pStruct.Add(name)
+        pStruct.Add(descripcion)
+        pStruct.Add(style)
+        pStruct.Add(ruleset)
+        pStruct.Add(rulesetOv)
+        pStruct.Add(rendermat)
+        pStruct.Add(type)
+        pStruct.Add(diameterIn)
+        pStruct.Add(lengthIn)
+        pStruct.Add(widthIn)
+        pStruct.Add(height)
+        pStruct.Add(angle)
+        pStruct.Add(align)
+        pStruct.Add(station)
+        pStruct.Add(offset)
+        pStruct.Add(refsurface)
+        pStruct.Add(insNort)
+        pStruct.Add(insEast)
+        pStruct.Add(insElev)
+        pStruct.Add(conPipes)
+        pStruct.Add(hGLine)
+        pStruct.Add(eGLine)
+
+        Return pStruct.ToArray
+    End Function
+End Class
+
+''' <summary>
+''' Gathers the pipes, fittings and appurtenances of one pressure network into three lists when it
+''' is built.
+''' </summary>
+Public Class C3DPipeNetworkPressure
+    Property id As ObjectId = ObjectId.Null
+    Property DisplayName As String = ""
+    Property Name As String = ""
+
+    Property LPp As List(Of C3DPressurePipe) = New List(Of C3DPressurePipe)
+    Property LPf As List(Of C3DPressureFitting) = New List(Of C3DPressureFitting)
+    Property LPa As List(Of C3DPressureAppurtenance) = New List(Of C3DPressureAppurtenance)
+
+    ''' <summary>
+    ''' Column headings for pressure pipe rows, 34 entries. Each row must list its values in this
+    ''' order.
+    ''' </summary>
+    Property cabecerasPp As String() = _
+        {
+        "Name",
+        "Description",
+        "Style",
+        "Render Material",
+        "Nominal Diameter Description",
+        "Reference Alignment",
+        "Reference Surface",
+        "Start Station",
+        "Start Offset",
+        "End Station",
+        "End Offset",
+        "Start Cover",
+        "End Cover",
+        "Minimum Cover",
+        "Maximum Cover",
+        "Start Easting",
+        "Start Northing",
+        "End Easting",
+        "End Northing",
+        "Start Centerline Elevation",
+        "End Centerline Elevation",
+        "Start Elevation Invert",
+        "End Elevation Invert",
+        "Start Elevation Outside Crown",
+        "End Elevation Outside Crown",
+        "2D Length",
+        "3D Length",
+        "Bearing",
+        "Slope",
+        "Horizontal Radius",
+        "Horizontal Chord Length",
+        "Horizontal Radius Point Northing",
+        "Horizontal Radius Point Easting",
+        "Vertical Radius"
+        }
+    ''' <summary>
+    ''' Column headings for fitting rows, 12 entries.
+    ''' </summary>
+    Property cabecerasPf As String() = _
+        {
+        "Name",
+        "Description",
+        "Style",
+        "Render Material",
+        "Nominal Diameter Description",
+        "Reference Alignment",
+        "Reference Surface",
+        "Station",
+        "Offset",
+        "Insertion Point Easting",
+        "Insertion Point Northing",
+        "Insertion Point Elevation"
+        }
+    Property cabecerasPa As String() = _
+        {
+        "Name",
+        "Description",
+        "Style",
+        "Render Material",
+        "Nominal Diameter Description",
+        "Reference Alignment",
+        "Reference Surface",
+        "Station",
+        "Offset",
+        "Insertion Point Easting",
+        "Insertion Point Northing",
+        "Insertion Point Elevation"
+        }
+
+    Sub New(oId As ObjectId)
+        Dim oCDoc As Autodesk.Civil.ApplicationServices.CivilDocument = Autodesk.Civil.ApplicationServices.CivilApplication.ActiveDocument
+        Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Dim oDb As Database = oDoc.Database
+        Dim oEd As Editor = oDoc.Editor
+
+        id = oId
+        ' Needs an open top transaction, like the structure reader. The id must be a
+        ' PressurePipeNetwork.
+        Dim pipeNetwork As PressurePipeNetwork = id.GetObject(OpenMode.ForRead)
+        Name = pipeNetwork.Name
+        DisplayName = pipeNetwork.DisplayName
+
+        For Each item As ObjectId In pipeNetwork.GetPipeIds()
+            Dim oC3DPp As New C3DPressurePipe(item)
+            ' Skips an item the list already holds, as judged by C3DPressurePipe's equality.
+            If (Not LPp.Contains(oC3DPp)) Then LPp.Add(oC3DPp)
+        Next
+        For Each item As ObjectId In pipeNetwork.GetFittingIds()
+            Dim oC3DPf As New C3DPressureFitting(item)
+            If (Not LPf.Contains(oC3DPf)) Then LPf.Add(oC3DPf)
+        Next
+        For Each item As ObjectId In pipeNetwork.GetAppurtenanceIds()
+            Dim oC3DPa As New C3DPressureAppurtenance(item)
+            If (Not LPa.Contains(oC3DPa)) Then LPa.Add(oC3DPa)
+        Next
+    End Sub
+End Class

@@ -1,0 +1,164 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmAlineaciones
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
+    'Se puede modificar usando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.tvAlineaciones = New System.Windows.Forms.TreeView()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.txtTotal = New System.Windows.Forms.Label()
+        Me.btnInforme = New System.Windows.Forms.Button()
+        Me.pbDatos = New System.Windows.Forms.ProgressBar()
+        Me.btnCerrar = New System.Windows.Forms.Button()
+        Me.btnBuscar = New System.Windows.Forms.Button()
+        Me.dgvDatos = New System.Windows.Forms.DataGridView()
+        Me.lblDatos = New System.Windows.Forms.Label()
+        CType(Me.dgvDatos, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'tvAlineaciones
+        '
+        Me.tvAlineaciones.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.tvAlineaciones.Location = New System.Drawing.Point(12, 29)
+        Me.tvAlineaciones.Name = "tvAlineaciones"
+        Me.tvAlineaciones.Size = New System.Drawing.Size(130, 427)
+        Me.tvAlineaciones.TabIndex = 0
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(12, 9)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(73, 13)
+        Me.Label1.TabIndex = 1
+        Me.Label1.Text = "Alineaciones :"
+        '
+        'txtTotal
+        '
+        Me.txtTotal.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.txtTotal.AutoSize = True
+        Me.txtTotal.Location = New System.Drawing.Point(15, 467)
+        Me.txtTotal.Name = "txtTotal"
+        Me.txtTotal.Size = New System.Drawing.Size(43, 13)
+        Me.txtTotal.TabIndex = 2
+        Me.txtTotal.Text = "Total = "
+        '
+        'btnInforme
+        '
+        Me.btnInforme.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnInforme.Enabled = False
+        Me.btnInforme.Location = New System.Drawing.Point(1014, 462)
+        Me.btnInforme.Name = "btnInforme"
+        Me.btnInforme.Size = New System.Drawing.Size(130, 23)
+        Me.btnInforme.TabIndex = 4
+        Me.btnInforme.Text = "Generar Informe"
+        Me.btnInforme.UseVisualStyleBackColor = True
+        '
+        'pbDatos
+        '
+        Me.pbDatos.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.pbDatos.Location = New System.Drawing.Point(148, 431)
+        Me.pbDatos.Name = "pbDatos"
+        Me.pbDatos.Size = New System.Drawing.Size(996, 23)
+        Me.pbDatos.TabIndex = 5
+        '
+        'btnCerrar
+        '
+        Me.btnCerrar.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnCerrar.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCerrar.Location = New System.Drawing.Point(660, 464)
+        Me.btnCerrar.Name = "btnCerrar"
+        Me.btnCerrar.Size = New System.Drawing.Size(53, 23)
+        Me.btnCerrar.TabIndex = 6
+        Me.btnCerrar.Text = "Cerrar"
+        Me.btnCerrar.UseVisualStyleBackColor = True
+        '
+        'btnBuscar
+        '
+        Me.btnBuscar.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnBuscar.Enabled = False
+        Me.btnBuscar.Location = New System.Drawing.Point(151, 4)
+        Me.btnBuscar.Name = "btnBuscar"
+        Me.btnBuscar.Size = New System.Drawing.Size(194, 25)
+        Me.btnBuscar.TabIndex = 8
+        Me.btnBuscar.Text = "Buscar Entidades/Subentidades"
+        Me.btnBuscar.UseVisualStyleBackColor = True
+        '
+        'dgvDatos
+        '
+        Me.dgvDatos.AllowUserToAddRows = False
+        Me.dgvDatos.AllowUserToDeleteRows = False
+        Me.dgvDatos.AllowUserToOrderColumns = True
+        Me.dgvDatos.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.dgvDatos.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.dgvDatos.Location = New System.Drawing.Point(148, 116)
+        Me.dgvDatos.Name = "dgvDatos"
+        Me.dgvDatos.ReadOnly = True
+        Me.dgvDatos.Size = New System.Drawing.Size(996, 309)
+        Me.dgvDatos.TabIndex = 9
+        '
+        'lblDatos
+        '
+        Me.lblDatos.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.lblDatos.Location = New System.Drawing.Point(148, 34)
+        Me.lblDatos.Name = "lblDatos"
+        Me.lblDatos.Size = New System.Drawing.Size(996, 69)
+        Me.lblDatos.TabIndex = 10
+        Me.lblDatos.Text = "..."
+        '
+        'frmAlineaciones
+        '
+        Me.AcceptButton = Me.btnInforme
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.CancelButton = Me.btnCerrar
+        Me.ClientSize = New System.Drawing.Size(1156, 492)
+        Me.Controls.Add(Me.lblDatos)
+        Me.Controls.Add(Me.dgvDatos)
+        Me.Controls.Add(Me.btnBuscar)
+        Me.Controls.Add(Me.btnCerrar)
+        Me.Controls.Add(Me.pbDatos)
+        Me.Controls.Add(Me.btnInforme)
+        Me.Controls.Add(Me.txtTotal)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.tvAlineaciones)
+        Me.Name = "frmAlineaciones"
+        Me.Text = "frmSolidos"
+        CType(Me.dgvDatos, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents tvAlineaciones As System.Windows.Forms.TreeView
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtTotal As System.Windows.Forms.Label
+    Friend WithEvents btnInforme As System.Windows.Forms.Button
+    Friend WithEvents pbDatos As System.Windows.Forms.ProgressBar
+    Friend WithEvents btnCerrar As System.Windows.Forms.Button
+    Friend WithEvents btnBuscar As System.Windows.Forms.Button
+    Friend WithEvents dgvDatos As System.Windows.Forms.DataGridView
+    Friend WithEvents lblDatos As Label
+End Class

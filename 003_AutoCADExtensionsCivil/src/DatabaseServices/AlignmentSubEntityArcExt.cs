@@ -1,0 +1,83 @@
+using System;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.Civil.DatabaseServices;
+
+namespace AutoCAD.Extensions.Civil.DatabaseServices
+{
+    public static class AlignmentSubEntityArcExt
+    {
+        public static Line2d GetStartTangent(this AlignmentSubEntityArc arc)
+        {
+            return new Line2d(arc.StartPoint, new Vector2d(Math.Sin(arc.StartDirection), Math.Cos(arc.StartDirection)));
+        }
+
+        public static double GetStartAngle(this AlignmentSubEntityArc arc)
+        {
+            return arc.Clockwise ? Math.PI - arc.StartDirection : -arc.StartDirection;
+        }
+
+        public static Line2d GetEndTangent(this AlignmentSubEntityArc arc)
+        {
+            return new Line2d(arc.EndPoint, new Vector2d(Math.Sin(arc.EndDirection), Math.Cos(arc.EndDirection)));
+        }
+
+        public static double GetEndAngle(this AlignmentSubEntityArc arc)
+        {
+            if (arc.Clockwise)
+            {
+                var r = Math.PI - arc.EndDirection;
+
+                if (r > arc.GetStartAngle())
+                    r -= Math.PI * 2.0;
+
+                return r;
+            }
+
+            var d = -arc.EndDirection;
+
+            if (d < arc.GetStartAngle())
+                d += Math.PI * 2.0;
+
+            return d;
+        }
+
+        public static double GetStationFor(this AlignmentSubEntityArc arc, Point2d point)
+        {
+            var angle = new Line2d(arc.CenterPoint, point).Direction.Angle;
+
+            double newAngle;
+
+            if (angle < arc.GetStartAngle())
+                newAngle = angle + Math.PI * 2.0;
+            else if (angle > arc.GetEndAngle())
+                newAngle = angle - Math.PI * 2.0;
+            else
+                newAngle = angle;
+
+            return (arc.EndStation - arc.StartStation) * (newAngle - arc.GetStartAngle()) /
+                   (arc.GetEndAngle() - arc.GetStartAngle()) + arc.StartStation;
+        }
+
+        public static PI[] PIPoints(this AlignmentSubEntityArc arc)
+        {
+            if (arc.GreaterThan180)
+            {
+                var p = new Line2d(arc.PassThroughPoint1,
+                                   (arc.PassThroughPoint1 - arc.CenterPoint).GetPerpendicularVector());
+                var pi1 = arc.GetStartTangent().IntersectWith(p)[0];
+                var pi2 = arc.GetEndTangent().IntersectWith(p)[0];
+
+                return new[]
+                       {
+                           new PI(pi1, arc.GetStationFor(pi1)), new PI(pi2, arc.GetStationFor(pi2))
+                       };
+            }
+
+            var points = arc.GetStartTangent().IntersectWith(arc.GetEndTangent());
+
+            return points?.Length > 0
+                       ? new[] {new PI(points[0], arc.PIStation)}
+                       : Array.Empty<PI>();
+        }
+    }
+}

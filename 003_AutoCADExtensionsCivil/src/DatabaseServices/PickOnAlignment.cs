@@ -1,0 +1,7 @@
+namespace AutoCAD.Extensions.Civil.DatabaseServices
+{
+    public enum PickOnAlignment
+    {
+        Station, Offset
+    }
+}

@@ -1,0 +1,48 @@
+using AutoCAD.Extensions.Civil.DatabaseServices;
+using AutoCAD.Extensions.Civil.Properties;
+using AutoCAD.Extensions.EditorInput;
+using AutoCAD.Extensions.UI.Controls;
+using Autodesk.Civil.DatabaseServices;
+using System.Windows;
+using System.Windows.Controls;
+
+namespace AutoCAD.Extensions.Civil.UI
+{
+    public class OffsetAlignmentPicker : OffsetAlignmentComboBox
+    {
+
+        public string PickMessage
+        {
+            get => (string)GetValue(PickMessageProperty);
+            set => SetValue(PickMessageProperty, value);
+        }
+
+        public static readonly DependencyProperty PickMessageProperty =
+              DependencyProperty.Register("PickMessage", typeof(string), typeof(OffsetAlignmentPicker), new PropertyMetadata(Resources.PickOffsetAlignment));
+
+
+        static OffsetAlignmentPicker()
+        {
+            OffsetAlignmentComboBox.UpdateMetadata(typeof(OffsetAlignmentPicker));
+        }
+
+        public override void OnApplyTemplate()
+        {
+            base.OnApplyTemplate();
+
+            if (GetTemplateChild("Part_PickOffsetAlignment") is Button b_PickOffsetAlignment)
+            {
+                b_PickOffsetAlignment.Click += (s, e) =>
+                {
+                    var resultAligmnemt = BaseAlignmentId.PickOffsetAlignment(PickMessage, OnlyDynamicUpdate);
+                    if (resultAligmnemt.Status is PromptStatus.OK)
+                    {
+                        SelectedItem = resultAligmnemt.PickedEntity;
+                    }
+                };
+            }
+
+        }
+
+    }
+}

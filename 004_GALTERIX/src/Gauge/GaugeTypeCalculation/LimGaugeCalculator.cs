@@ -1,0 +1,239 @@
+using GALTERIX.Gauge.Common;
+using GALTERIX.Gauge.Interfaces;
+using GALTERIX.Gauge.Models;
+using System;
+
+namespace GALTERIX.Gauge.GaugeTypeCalculation
+{
+    public class LimDACalculator : IDACalculator
+    {
+        public double[] Get_J(double[] p)
+        {
+            var J = new double[5];
+
+            var Sign = p[6];
+            var sign = Sign;
+
+            J[1] = Sign * System.Math.Sqrt(System.Math.Pow(p[0], 2) + System.Math.Pow(p[1] + p[2], 2) + System.Math.Pow(p[3], 2) + System.Math.Pow(p[4], 2) + System.Math.Pow(p[5], 2));
+            J[2] = Sign * System.Math.Sqrt(System.Math.Pow(p[0], 2) + System.Math.Pow(p[1], 2));
+
+            var a = System.Math.Pow(p[0], 2) - System.Math.Pow(p[1] + p[2], 2) - System.Math.Pow(p[3], 2) - System.Math.Pow(p[4], 2) - System.Math.Pow(p[5], 2);
+            if (a < 0)
+            {
+                a = System.Math.Abs(a);
+                sign = -1 * Sign;
+            }
+
+            J[3] = sign * System.Math.Sqrt(a);
+
+            a = System.Math.Pow(p[0], 2) - System.Math.Pow(p[1], 2);
+            if (a < 0)
+            {
+                a = System.Math.Abs(a);
+                sign = -1 * Sign;
+            }
+
+            J[4] = sign * System.Math.Sqrt(a);
+
+            return J;
+        }
+
+        public double[] Get_V(double[] p)
+        {
+            var V = new double[9];
+
+            var Sign = p[6];
+            var sign = Sign;
+
+            var a1 = p[1] < 0 ? p[1] : 0;
+            var a2 = p[1] > 0 ? p[1] : 0;
+
+            var a = System.Math.Pow(p[0], 2) - System.Math.Pow(a1, 2) - System.Math.Pow(p[3], 2) - System.Math.Pow(p[4], 2) - System.Math.Pow(p[5], 2);
+            if (a < 0)
+            {
+                a = System.Math.Abs(a);
+                sign = -Sign;
+            }
+
+            V[1] = sign * System.Math.Sqrt(a);
+
+            a = System.Math.Pow(p[0], 2) - System.Math.Pow(p[2], 2) - System.Math.Pow(p[3], 2) - System.Math.Pow(p[4], 2) - System.Math.Pow(p[5], 2);
+            if (a < 0)
+            {
+                a = System.Math.Abs(a);
+                sign = -Sign;
+            }
+
+            V[2] = sign * System.Math.Sqrt(a);
+
+            V[3] = p[0];
+            V[4] = p[0];
+
+            V[5] = Sign * System.Math.Sqrt(System.Math.Pow(p[0], 2) + System.Math.Pow(a2, 2) + System.Math.Pow(p[3], 2) + System.Math.Pow(p[4], 2) + System.Math.Pow(p[5], 2));
+            V[6] = Sign * System.Math.Sqrt(System.Math.Pow(p[0], 2) + System.Math.Pow(p[2], 2) + System.Math.Pow(p[3], 2) + System.Math.Pow(p[4], 2) + System.Math.Pow(p[5], 2));
+            V[7] = p[0];
+            V[8] = p[0];
+
+            return V;
+        }
+    }
+
+    public class LimGaugeCalculator : IGaugeCalculatorType
+    {
+        private readonly IParameters _parameters;
+        private readonly BaseCalculator _baseCalculator;
+        private readonly IDACalculator _daCalculator;
+
+        public LimGaugeCalculator(IParameters parameters)
+        {
+            _parameters = parameters;
+
+            _baseCalculator = new BaseCalculator(parameters);
+            _daCalculator = new LimDACalculator();
+        }
+
+        public void Get_B(GaugeShape gaugeShape, GaugeOptions gaugeOptions)
+        {
+            var isRight = !gaugeOptions.isLine ? 1 : 0;
+
+            for (int i = 0; i < gaugeShape.NumPoints; i++)
+            {
+                var x0 = gaugeShape.LeftCoordinates[0, i];
+                var y0 = gaugeShape.LeftCoordinates[1, i];
+
+                gaugeOptions.Velocity = 3.6 * System.Math.Sqrt(9.8100 * gaugeOptions.Radius * (gaugeOptions.Cant + gaugeOptions.CantDef) / _parameters.L);   // km/h
+
+                var Si = _parameters.Get_Si(gaugeOptions.GaugeShapeType, y0, gaugeOptions.Radius);
+                var Sa = _parameters.Get_Sa(gaugeOptions.GaugeShapeType, y0, gaugeOptions.Radius);
+
+                var Dqd = _baseCalculator.Get_QSD(gaugeOptions.GaugeShapeType, y0, gaugeOptions.Cant);
+                var Dqi = _baseCalculator.Get_QSI(gaugeOptions.GaugeShapeType, y0, gaugeOptions.CantDef);
+                var Dvia = _baseCalculator.Get_Tvia(gaugeOptions.TrackType);
+
+                var DBG = _baseCalculator.Get_DBG(gaugeOptions.GaugeShapeType, y0, gaugeOptions.TrackType, gaugeOptions.Velocity);
+                var DBC = _baseCalculator.Get_DBC(gaugeOptions.GaugeShapeType, y0, gaugeOptions.TrackType, gaugeOptions.Velocity);
+
+                var DBsu = _baseCalculator.Get_DBsu(gaugeOptions.GaugeShapeType, y0);
+                var DBca = _baseCalculator.Get_DBca(gaugeOptions.GaugeShapeType, y0);
+
+                var Dosci = _baseCalculator.Get_Dosci(gaugeOptions.GaugeShapeType, y0, gaugeOptions.TrackType, gaugeOptions.TrackState);
+                var Dosca = _baseCalculator.Get_Dosca(gaugeOptions.GaugeShapeType, y0, gaugeOptions.TrackType, gaugeOptions.TrackState);
+
+                var Sign = y0 < 0.5 ? 1 : 1.2;
+
+                var ktqd = new double[] { Dvia, DBG, DBC, DBsu, DBca, Dosci, Sign };
+                var kjti = _daCalculator.Get_J(ktqd);
+
+                ktqd[5] = Dosca;
+                var rvrd = _daCalculator.Get_J(ktqd);
+
+                if (i == gaugeShape.NumPoints - 1)
+                {
+                    gaugeShape.LeftCoordinates[2, i] = x0 + Si + kjti[2];
+                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + rvrd[2];
+
+                    gaugeShape.LeftCoordinates[4, i] = x0 + Si + kjti[4];
+                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + rvrd[4];
+
+                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + kjti[2];
+                    gaugeShape.RightCoordinates[6, i] = x0 + Sa + rvrd[2];
+
+                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + kjti[4];
+                    gaugeShape.RightCoordinates[8, i] = x0 + Sa + rvrd[4];
+                }
+
+                else
+                {
+                    gaugeShape.LeftCoordinates[2, i] = x0 + Si - isRight * Dqi + kjti[1];
+                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + isRight * Dqi + rvrd[1];
+
+                    gaugeShape.LeftCoordinates[4, i] = x0 + Si - isRight * Dqi + kjti[3];
+                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + isRight * Dqi + rvrd[3];
+
+                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + isRight * Dqd + kjti[1];
+                    gaugeShape.RightCoordinates[6, i] = x0 + Sa - isRight * Dqd + rvrd[1];
+
+                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + isRight * Dqd + kjti[3];
+                    gaugeShape.RightCoordinates[8, i] = x0 + Sa - isRight * Dqd + rvrd[3];
+                }
+            }
+        }
+
+        public void Get_H(GaugeShape gaugeShape, GaugeOptions gaugeOptions)
+        {
+            var isRight = !gaugeOptions.isLine ? 1 : 0;
+
+            for (var i = 0; i < gaugeShape.NumPoints; i++)
+            {
+                var x0 = gaugeShape.LeftCoordinates[0, i];
+                var y0 = gaugeShape.LeftCoordinates[1, i];
+
+                gaugeOptions.Velocity = 3.6 * System.Math.Sqrt(9.8100 * gaugeOptions.Radius * (gaugeOptions.Cant + gaugeOptions.CantDef) / _parameters.L);   // km/h
+
+                var DHRV = _baseCalculator.Get_DHRV(gaugeOptions.Kv);
+                var DHPTD = _baseCalculator.Get_HPTD(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.Cant);
+                var DHPTI = _baseCalculator.Get_HPTI(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.CantDef);
+                var DHGN = _baseCalculator.Get_TN(gaugeOptions.TrackType);
+                var DHGCi = _baseCalculator.Get_DHGCi(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.TrackType, gaugeOptions.Velocity);
+                var DHGCa = _baseCalculator.Get_DHGCa(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.TrackType, gaugeOptions.Velocity);
+                var DHsu = _baseCalculator.Get_DHsu(x0);
+                var DHca = _baseCalculator.Get_DHca(x0);
+                var DHosci = _baseCalculator.Get_DHosci(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.TrackType, gaugeOptions.TrackState);
+                var DHosca = _baseCalculator.Get_DHosca(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.TrackType, gaugeOptions.TrackState);
+
+                var Sign = y0 < 0.5 ? 1 : 1.2;
+
+                var ia = new double[] { DHGN, DHGCi, DHGCa, DHsu, DHca, DHosci, Sign };
+                var riOa = _daCalculator.Get_V(ia);
+
+                ia[5] = DHosca;
+                var aa = _daCalculator.Get_V(ia);
+
+                if (i == 0)
+                {
+                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + isRight * DHPTI + riOa[1];
+                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV - isRight * DHPTI + aa[2];
+
+                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + isRight * DHPTI + riOa[5];
+                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV - isRight * DHPTI + aa[6];
+
+                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV - isRight * DHPTD + riOa[1];
+                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + isRight * DHPTD + aa[2];
+
+                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV - isRight * DHPTD + riOa[5];
+                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + isRight * DHPTD + aa[6];
+                }
+
+                else if (i == gaugeShape.NumPoints - 1)
+                {
+                    gaugeShape.LeftCoordinates[3, i] = y0 - DHRV - riOa[3];
+                    gaugeShape.RightCoordinates[3, i] = y0 - DHRV - aa[4];
+
+                    gaugeShape.LeftCoordinates[5, i] = y0 - DHRV - riOa[7];
+                    gaugeShape.RightCoordinates[5, i] = y0 - DHRV - aa[8];
+
+                    gaugeShape.LeftCoordinates[7, i] = y0 - DHRV - riOa[3];
+                    gaugeShape.RightCoordinates[7, i] = y0 - DHRV - aa[4];
+
+                    gaugeShape.LeftCoordinates[9, i] = y0 - DHRV - riOa[7];
+                    gaugeShape.RightCoordinates[9, i] = y0 - DHRV - aa[8];
+                }
+
+                else
+                {
+                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + riOa[3];
+                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV + aa[4];
+
+                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + riOa[7];
+                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV + aa[8];
+
+                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV + riOa[3];
+                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + aa[4];
+
+                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV + riOa[7];
+                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + aa[8];
+                }
+            }
+        }
+    }
+}

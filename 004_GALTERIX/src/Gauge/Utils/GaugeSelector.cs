@@ -1,0 +1,49 @@
+using System.Reflection;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.Civil.ApplicationServices;
+using GALTERIX.C3DUtils;
+
+namespace GALTERIX.Gauge.Utils;
+
+public static class GaugeSelector
+{
+    public static ObjectId GetGauge()
+    {
+        var pktFile = Path.Combine(
+            Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)!,
+            "Contorno_9.pkt"
+        );
+
+        var civilDoc = CivilApplication.ActiveDocument;
+
+        var gaugeObjectId = ObjectId.Null;
+
+        var (hasSubAssemblie, objectId) = SubassemblyUtils.HasSub("Galibo");
+
+        gaugeObjectId = hasSubAssemblie
+            ? objectId
+            : civilDoc.SubassemblyCollection.ImportSACSubassembly("Contorno_9", pktFile, new Point3d(0, 0, 0));
+
+        return gaugeObjectId;
+    }
+
+    public static ObjectId GetElecGauge()
+    {
+        var pktFile = Path.Combine(
+            Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)!,
+            "Contorno_0.pkt"
+        );
+
+        var civilDoc = CivilApplication.ActiveDocument;
+        var elecGaugeObjectId = ObjectId.Null;
+
+        var (hasSubAssemblie, objectId) = SubassemblyUtils.HasSub("Electrico");
+
+        elecGaugeObjectId = hasSubAssemblie
+            ? objectId
+            : civilDoc.SubassemblyCollection.ImportSACSubassembly("Contorno_0", pktFile, new Point3d(0, 0, 0));
+
+        return elecGaugeObjectId;
+    }
+}

@@ -1,0 +1,248 @@
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.Civil.DatabaseServices;
+using System;
+using System.Collections.Generic;
+using CIVIL_FFCC_FENROVEL.C3DUtils;
+using CIVIL_FFCC_FENROVEL.Constants;
+using Autodesk.AutoCAD.ApplicationServices.Core;
+
+namespace CIVIL_FFCC_FENROVEL.Reports
+{
+    public class LayoutReports
+    {
+        #region Reportes tipo 
+        public static Tuple<RESULT, List<string[]>> LayoutReportByEntities(ObjectId alignId)
+        {
+            Database acCurDb = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database;
+            List<string[]> data = new List<string[]>();
+            RESULT res = RESULT.OK;
+
+            using (Transaction accTrans = acCurDb.TransactionManager.StartTransaction())
+            {
+                Alignment alignment = accTrans.GetObject(alignId, OpenMode.ForRead) as Alignment;
+                RailAlignmentInfo info = alignment.RailAlignmentInfo;
+
+                double getAzimut(double X, double Y)
+                {
+                    Vector3d normal = alignment.GetFirstDerivative(new Point3d(X, Y, 0));
+                    double radianes = normal.GetAngleTo(new Vector3d(0, 1, 0));
+                    return 180 * radianes / Math.PI;
+                }
+
+                double getCant(double sta)
+                {
+                    try
+                    {
+                        RailCANTInfo cantInfo = info.GetCantInfoAtStation(sta);
+                        return 1000 * cantInfo.AppliedCANT;
+                    }
+                    catch
+                    {
+                        return -1.0;
+                    }
+                }
+                int ids = alignment.Entities.FirstEntity;
+                int idf = alignment.Entities.LastEntity;
+                int ne = 1;
+                while (true)
+                {
+                    AlignmentEntity entity = alignment.Entities.EntityAtId(ids);
+                    switch (entity.EntityType)
+                    {
+                        case AlignmentEntityType.Line:
+                            AlignmentLine line = entity as AlignmentLine;
+                            data.Add(new string[]
+                            {       ne.ToString(),
+                                    "RECT",
+                                    string.Format("{0:#,0.000}",line.Length),
+                                    string.Format("{0:#,0.000}",line.StartStation),
+                                    string.Format("{0:#,0.0000}",line.StartPoint.X),
+                                    string.Format("{0:#,0.0000}",line.StartPoint.Y),
+                                    "",
+                                    "",
+                                    string.Format("{0:#,0.0000}",getAzimut(line.StartPoint.X, line.StartPoint.Y)),
+                                    "",
+                            });
+                            ne = ne + 1;
+                            break;
+                        case AlignmentEntityType.Arc:
+                            AlignmentArc arc = entity as AlignmentArc;
+                            data.Add(new string[]
+                                {       ne.ToString(),
+                                        "CURV",
+                                        string.Format("{0:#,0.000}",arc.Length),
+                                        string.Format("{0:#,0.000}",arc.StartStation),
+                                        string.Format("{0:#,0.0000}",arc.StartPoint.X),
+                                        string.Format("{0:#,0.0000}",arc.StartPoint.Y),
+                                        string.Format("{0:#,0.000}",arc.Radius),
+                                        "",
+                                        string.Format("{0:#,0.0000}",getAzimut(arc.StartPoint.X, arc.StartPoint.Y)),
+                                        string.Format("{0:#,0.0000}",getCant(.5* arc.StartStation + .5*arc.EndStation)),
+                                });
+                            ne = ne + 1;
+                            break;
+                        case AlignmentEntityType.Spiral:
+                            AlignmentSpiral spi = entity as AlignmentSpiral;
+                            data.Add(new string[]
+                                {       ne.ToString(),
+                                        "CLOT",
+                                        string.Format("{0:#,0.000}",spi.Length),
+                                        string.Format("{0:#,0.000}",spi.StartStation),
+                                        string.Format("{0:#,0.0000}",spi.StartPoint.X),
+                                        string.Format("{0:#,0.0000}",spi.StartPoint.Y),
+                                        "",
+                                        string.Format("{0:#,0.000}",spi.A),
+                                        string.Format("{0:#,0.0000}",getAzimut(spi.StartPoint.X, spi.StartPoint.Y)),
+                                        ""
+                                });
+                            ne = ne + 1;
+                            break;
+                        case AlignmentEntityType.SpiralCurveSpiral:
+                            AlignmentSCS scs = entity as AlignmentSCS;
+                            AlignmentSubEntitySpiral spi1 = scs.SpiralIn;
+                            data.Add(new string[]
+                                {       ne.ToString(),
+                                        "CLOT",
+                                        string.Format("{0:#,0.000}",spi1.Length),
+                                        string.Format("{0:#,0.000}",spi1.StartStation),
+                                        string.Format("{0:#,0.0000}",spi1.StartPoint.X),
+                                        string.Format("{0:#,0.0000}",spi1.StartPoint.Y),
+                                        "",
+                                        string.Format("{0:#,0.000}",spi1.A),
+                                        string.Format("{0:#,0.0000}",getAzimut(spi1.StartPoint.X, spi1.StartPoint.Y)),
+                                        ""
+                                });
+                            ne = ne + 1;
+                            AlignmentSubEntityArc arc1 = scs.Arc;
+                            data.Add(new string[]
+                                {       ne.ToString(),
+                                        "CURV",
+                                        string.Format("{0:#,0.000}",arc1.Length),
+                                        string.Format("{0:#,0.000}",arc1.StartStation),
+                                        string.Format("{0:#,0.0000}",arc1.StartPoint.X),
+                                        string.Format("{0:#,0.0000}",arc1.StartPoint.Y),
+                                        string.Format("{0:#,0.000}",arc1.Radius),
+                                        "",
+                                        string.Format("{0:#,0.0000}",getAzimut(arc1.StartPoint.X, arc1.StartPoint.Y)),
+                                        string.Format("{0:#,0.0000}",getCant(.5* arc1.StartStation + .5*arc1.EndStation)),
+                                });
+                            ne = ne + 1;
+                            AlignmentSubEntitySpiral spi2 = scs.SpiralOut;
+                            data.Add(new string[]
+                                {       ne.ToString(),
+                                        "CLOT",
+                                        string.Format("{0:#,0.000}",spi2.Length),
+                                        string.Format("{0:#,0.000}",spi2.StartStation),
+                                        string.Format("{0:#,0.0000}",spi2.StartPoint.X),
+                                        string.Format("{0:#,0.0000}",spi2.StartPoint.Y),
+                                        "",
+                                        string.Format("{0:#,0.000}",spi2.A),
+                                        string.Format("{0:#,0.0000}",getAzimut(spi2.StartPoint.X, spi2.StartPoint.Y)),
+                                        ""
+                                });
+                            ne = ne + 1;
+                            break;
+                        default:
+                            res = RESULT.UNKOWN_ENTITY;
+                            ne = ne + 1;
+                            break;
+                    }
+                    if (ids == idf) break;
+                    ids = entity.EntityAfter;
+
+                }
+                accTrans.Commit();
+            }
+
+            return new Tuple<RESULT, List<string[]>>(res, data);
+        }
+
+        public static Tuple<RESULT, List<string[]>> LayoutReportByStations(ObjectId alignId, Profile profile, Profile terrain, bool hasCant, double interval = 20)
+        {
+            Database acCurDb = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database;
+            List<string[]> data = new List<string[]>();
+            RESULT res = RESULT.OK;
+
+            using (Transaction accTrans = acCurDb.TransactionManager.StartTransaction())
+            {
+                Alignment alignment = accTrans.GetObject(alignId, OpenMode.ForRead) as Alignment;
+                List<Station> listStation = StationFromAlignment.Get(alignment, interval);
+                RailAlignmentInfo info = alignment.RailAlignmentInfo;
+
+                double getAzimut(double X, double Y)
+                {
+                    Vector3d normal = alignment.GetFirstDerivative(new Point3d(X, Y, 0));
+                    double radianes = normal.GetAngleTo(new Vector3d(0, 1, 0));
+                    return 180 * radianes / Math.PI;
+                }
+
+                string getEntityType(double sta)
+                {
+                    AlignmentEntityType tt = alignment.Entities.EntityAtStation(sta).EntityType;
+                    if (tt == AlignmentEntityType.Line)
+                    {
+                        return "RECT";
+                    }
+                    if (tt == AlignmentEntityType.Arc)
+                    {
+                        return "CIRC";
+                    }
+                    if (tt == AlignmentEntityType.Spiral)
+                    {
+                        return "CLOT";
+                    }
+                    if (tt == AlignmentEntityType.SpiralCurveSpiral)
+                    {
+                        AlignmentEntity entity = alignment.Entities.EntityAtStation(sta);
+                        AlignmentSubEntityArc arc = (entity as AlignmentSCS).Arc;
+                        if (sta >= arc.StartStation && sta <= arc.EndStation)
+                        {
+                            return "CIRC";
+                        }
+                        else
+                        {
+                            return "CLOT";
+                        }
+                    }
+                    return "----";
+                }
+
+                double getCant(double sta)
+                {
+                    try
+                    {
+                        RailCANTInfo cantInfo = info.GetCantInfoAtStation(sta);
+                        return 1000 * cantInfo.AppliedCANT;
+                    }
+                    catch
+                    {
+                        return -1.0;
+                    }
+                }
+                foreach (Station station in listStation)
+                {
+                    double subs = station.RawStation;
+                    double correctedSubs = (subs != 0) ? subs - 0.001 : subs;
+                    double radio = alignment.GetInstantaneousRadius(correctedSubs);
+                    data.Add(new string[]
+                    {
+                        string.Format("{0:#,0.000}",station.RawStation),
+                        getEntityType(station.RawStation),
+                        string.Format("{0:#,0.0000}",station.Location.X),
+                        string.Format("{0:#,0.0000}",station.Location.Y),
+                        string.Format("{0:#,0.000}",(double.IsInfinity(radio))?"":(object)radio),
+                        string.Format("{0:#,0.000}",getAzimut(station.Location.X, station.Location.Y)),
+                        (hasCant)?string.Format("{0:#,0.00}",getCant(station.RawStation)):string.Empty,
+                        (profile != null)?string.Format("{0:#,0.00}", profile.ElevationAt(station.RawStation)):string.Empty,
+                        (terrain != null) ? string.Format("{0:#,0.00}", terrain.ElevationAt(station.RawStation)) : string.Empty
+                    });
+                }
+                accTrans.Commit();
+            }
+
+            return new Tuple<RESULT, List<string[]>>(res, data);
+        }
+        #endregion
+    }
+}

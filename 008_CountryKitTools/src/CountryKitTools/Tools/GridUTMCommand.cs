@@ -1,0 +1,106 @@
+using System;
+using Autodesk.AutoCAD.Runtime;
+using Autodesk.AutoCAD.EditorInput;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using CountryKitTools.Runtime;
+using CountryKitTools.Utils;
+using GEO = Autodesk.AutoCAD.Geometry;
+
+namespace CountryKitTools.Tools
+{
+    public class GridUTMCommand
+    {
+
+        #region COMMAND GRIDUTM
+        [CommandMethod("GRIDUTM", CommandFlags.UsePickSet)]
+        public static void Execute()
+        {
+            if (!IsModelSpace())
+            {
+                //Selecciona un viewport para dibujar una reticula de referencia
+                Picker pck2 = new Picker(Resources.Notices.SelViewPort, false);
+                Entity ent;
+                if (pck2.Entity(new Type[] { typeof(Viewport) }, out ent))
+                {
+                    GEO.Point3d min, max, lmin, lmax;
+                    min = ent.GeometricExtents.MinPoint;
+                    max = ent.GeometricExtents.MaxPoint;
+                    CalculateModelSpaceDiagonal(ent as Viewport, out lmin, out lmax);
+                    double distViewport = min.DistanceTo(max);
+                    double distPaperSpace = lmin.DistanceTo(lmax);
+                    double viewportToPaperScale = distViewport / distPaperSpace;
+                    double gridSpace;
+                    double X, Y;
+                    double markSize;
+                    //Selecciona el espaciamiento de la reticula
+                    if (pck2.DoubleNumber(out gridSpace, Resources.Notices.SelGridSpace, Math.Round(Math.Abs(lmax.X - lmin.X) / 10)))
+                    {
+                        if (pck2.DoubleNumber(out X, Resources.Notices.InitCoordX, Math.Round(lmin.X / gridSpace) * gridSpace))
+                        {
+                            if (pck2.DoubleNumber(out Y, Resources.Notices.InitCoordY, Math.Round(lmin.Y / gridSpace) * gridSpace))
+                            {
+                                if (pck2.DoubleNumber(out markSize, Resources.Notices.MarkSize, gridSpace * .05 * viewportToPaperScale))
+                                {
+                                    GridUTM grid = new GridUTM(min, max, gridSpace * viewportToPaperScale, true);
+                                    grid.DrawAsPlus(X, Y, gridSpace, markSize);
+                                }
+                            }
+                        }
+                    }
+                }
+                return;
+            }
+            Point3d ptMin;
+            Point3d ptMax;
+            double size;
+            //Selecciona el punto inferior izquierdo de la reticula
+            Picker pck = new Picker(Resources.Notices.SelPt_BottomLeft, false);
+            //Selecciona el punto superior derecho y el espaciamiento de la reticula
+            if (pck.Point(out ptMin) && pck.Point(ptMin, out ptMax, Resources.Notices.SelPt_TopRight) && pck.DoubleNumber(out size, Resources.Notices.SelGridSpace))
+            {
+                GridUTM gridUtm = new GridUTM(ptMin, ptMax, size, false);
+                string format;
+                string formatXY = Resources.Notices.FormatXY;
+                string formatNE = Resources.Notices.FormatNE;
+                //Define el formato de la coordenada a usar en el dibujo de la reticula: NE o XY
+                if (pck.KeyWords(out format, formatXY, formatNE, Resources.Notices.SelFormat))
+                {
+                    gridUtm.UseXY = (format != formatNE);
+
+                }
+                //Dibuja
+                gridUtm.Draw();
+            }
+        }
+        #endregion
+
+        #region FUNCTIONS & SUBROUTINES
+
+
+
+        /// <summary>
+        /// Calcula los limites del espacio modelo sobre el viewport delimitado
+        /// </summary>
+        /// <param name="viewport">Viewport donde se calculara el espacio modelo</param>
+        /// <param name="ptLimInf">Limite Inferior del espacio del modelo</param>
+        /// <param name="ptLimSup">Limite Superior del espacio del modelo</param>
+        private static void CalculateModelSpaceDiagonal(Viewport viewport, out Point3d ptLimInf, out GEO.Point3d ptLimSup)
+        {
+            Editor ed = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor;
+            //Calcula los limites del espacio del modelo
+            ptLimInf = new GEO.Point3d(-680.574, -33.8983, 0);
+            ptLimSup = new GEO.Point3d(4680.57, 4033.9, 0);
+            ed.WriteMessage("\nLimite Inferior y Limite Superior (X):{0:N3}\t{1:N3}", Math.Round(ptLimInf.X, 3), Math.Round(ptLimSup.X, 3));
+            ed.WriteMessage("\nLimite Inferior y Limite Superior (Y):{0:N3}\t{1:N3}", Math.Round(ptLimInf.Y, 3), Math.Round(ptLimSup.Y, 3));
+        }
+
+        private static bool IsModelSpace()
+        {
+            TransactionWrapper<object, bool> trWrapper = new TransactionWrapper<object, bool>(DbTransactions.CheckModelSpace);
+            return trWrapper.Run();
+        }
+        #endregion
+    }
+}

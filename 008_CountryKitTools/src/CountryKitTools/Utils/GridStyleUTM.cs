@@ -1,0 +1,10 @@
+namespace CountryKitTools.Utils
+{
+    public enum GridStyleUTM
+    {
+        Point,
+        Lines,
+        Cross,
+        Plus
+    }
+}

@@ -43,7 +43,7 @@ namespace Obdefen
                   
                     foreach (ObjectId entId in btr)
                     {
-                    Entity entity = tr.GetObject(entId, OpenMode.ForRead) as Entity;
+                    Autodesk.AutoCAD.DatabaseServices.Entity entity = tr.GetObject(entId, OpenMode.ForRead) as Autodesk.AutoCAD.DatabaseServices.Entity;
 
                         string tipe = entity.GetType().Name.ToString();
                         string queue = @"'" + entity.Handle;

@@ -2,7 +2,8 @@
 // A drawing file is a list of objects, each {"type": class name, "handle": hex, and its properties}. Entities at the top
 // go to model space; a BlockTableRecord lists its entities under "Entities" (paper space: "*Paper_Space"); other table
 // records go to their table (a record named like an existing one updates it); {"type": "Database", ...} sets the
-// drawing's own values. A class keeps in the file exactly the members marked [JsonProperty].
+// drawing's own values. A class keeps in the file exactly the members marked [JsonProperty] (a class that is also a
+// collection is kept as an object when it is marked [JsonObject]).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -160,7 +161,7 @@ namespace StandIn
         private sealed class TypedConverter : JsonConverter
         {
             public override bool CanConvert(Type t) => t.Assembly == StubAssembly && t.IsClass && t != typeof(Color) && t != typeof(Database)
-                && (typeof(DBObject).IsAssignableFrom(t) || !typeof(System.Collections.IEnumerable).IsAssignableFrom(t));
+                && (t.GetCustomAttribute<JsonObjectAttribute>(true) != null || !typeof(System.Collections.IEnumerable).IsAssignableFrom(t));
 
             public override object ReadJson(JsonReader reader, Type objectType, object existingValue, JsonSerializer serializer)
             {

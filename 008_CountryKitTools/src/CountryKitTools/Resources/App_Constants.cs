@@ -12,7 +12,7 @@ namespace CountryKitTools.Resources
         public const GridStyleUTM GRID_STYLE = GridStyleUTM.Lines;
 
         public const string LAYER_GRID_NAME = "C-Reticula-UTM";
-        public static Color LAYER_GRID_COLOR => Color.FromColorIndex(ColorMethod.ByLayer, 8);
+        public static Color LAYER_GRID_COLOR => Color.FromColorIndex(ColorMethod.ByAci, 8);
 
         #endregion
 
@@ -37,8 +37,8 @@ namespace CountryKitTools.Resources
         public const CellAlignment CELL_ALIGNMENT = CellAlignment.MiddleCenter;
 
         public const string LAYER_CC_NAME = "C-ANOT-CUADRO-CONST";
-        public static Color LAYER_CC_TABLE_COLOR => Color.FromColorIndex(ColorMethod.ByLayer, 7);
-        public static Color LAYER_CC_TXT_COLOR => Color.FromColorIndex(ColorMethod.ByLayer, 1);
+        public static Color LAYER_CC_TABLE_COLOR => Color.FromColorIndex(ColorMethod.ByAci, 7);
+        public static Color LAYER_CC_TXT_COLOR => Color.FromColorIndex(ColorMethod.ByAci, 1);
 
         public const string LAYER_CC_LABEL_NAME = "C-ANOT-CC-VERT";
 

@@ -43,7 +43,8 @@ namespace CountryKitTools.Tools
                             {
                                 if (pck2.DoubleNumber(out markSize, Resources.Notices.MarkSize, gridSpace * .05 * viewportToPaperScale))
                                 {
-                                    GridUTM grid = new GridUTM(min, max, gridSpace * viewportToPaperScale, true);
+                                    GEO.Point3d start = new GEO.Point3d(min.X + (X - lmin.X) * viewportToPaperScale, min.Y + (Y - lmin.Y) * viewportToPaperScale, 0);
+                                    GridUTM grid = new GridUTM(start, max, gridSpace * viewportToPaperScale, true);
                                     grid.DrawAsPlus(X, Y, gridSpace, markSize);
                                 }
                             }
@@ -62,8 +63,8 @@ namespace CountryKitTools.Tools
             {
                 GridUTM gridUtm = new GridUTM(ptMin, ptMax, size, false);
                 string format;
-                string formatXY = Resources.Notices.FormatXY;
-                string formatNE = Resources.Notices.FormatNE;
+                string formatXY = "XY";
+                string formatNE = "NE";
                 //Define el formato de la coordenada a usar en el dibujo de la reticula: NE o XY
                 if (pck.KeyWords(out format, formatXY, formatNE, Resources.Notices.SelFormat))
                 {
@@ -90,8 +91,9 @@ namespace CountryKitTools.Tools
         {
             Editor ed = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor;
             //Calcula los limites del espacio del modelo
-            ptLimInf = new GEO.Point3d(-680.574, -33.8983, 0);
-            ptLimSup = new GEO.Point3d(4680.57, 4033.9, 0);
+            double viewWidth = viewport.ViewHeight * viewport.Width / viewport.Height;
+            ptLimInf = new GEO.Point3d(viewport.ViewCenter.X - viewWidth / 2, viewport.ViewCenter.Y - viewport.ViewHeight / 2, 0);
+            ptLimSup = new GEO.Point3d(viewport.ViewCenter.X + viewWidth / 2, viewport.ViewCenter.Y + viewport.ViewHeight / 2, 0);
             ed.WriteMessage("\nLimite Inferior y Limite Superior (X):{0:N3}\t{1:N3}", Math.Round(ptLimInf.X, 3), Math.Round(ptLimSup.X, 3));
             ed.WriteMessage("\nLimite Inferior y Limite Superior (Y):{0:N3}\t{1:N3}", Math.Round(ptLimInf.Y, 3), Math.Round(ptLimSup.Y, 3));
         }

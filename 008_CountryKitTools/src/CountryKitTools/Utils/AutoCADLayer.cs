@@ -55,7 +55,7 @@ namespace CountryKitTools.Utils
                 //Verifica que el nombre sea valido
                 if (name == string.Empty || !name.IsValid(InvalidLayerCharacters.ToArray()))
                 {
-                    throw new Exception(global::CountryKitTools.Resources.Errors.LayerName);
+                    throw new Exception(string.Format(global::CountryKitTools.Resources.Errors.LayerName, name));
                 }
                 layName = name;
                 var wrapper = new TransactionWrapper<object,ObjectId>( LayerTransactions.CreateLayerTransaction );
@@ -65,7 +65,7 @@ namespace CountryKitTools.Utils
             catch (System.Exception ex)
             {
                 //Muestra un error en caso de no poder crear la capa
-                throw new Exception(global::CountryKitTools.Resources.Errors.CreateLayer, ex);
+                throw new Exception(string.Format(global::CountryKitTools.Resources.Errors.CreateLayer, ex.Message), ex);
             }
         }
 

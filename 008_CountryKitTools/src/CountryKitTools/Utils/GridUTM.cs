@@ -34,11 +34,11 @@ namespace CountryKitTools.Utils
             RowCount = (int)Math.Round(Math.Abs(ptMax.Y - ptMin.Y) / size);
             if (surpass)
             {
-                if (((RowCount + 1) * size) > ptMax.Y)
+                if ((ptMin.Y + RowCount * size) > ptMax.Y)
                 {
                     RowCount--;
                 }
-                if (((ColumnCount + 1) * size) > ptMax.X)
+                if ((ptMin.X + ColumnCount * size) > ptMax.X)
                 {
                     ColumnCount--;
                 }
@@ -53,7 +53,7 @@ namespace CountryKitTools.Utils
             {
                 DrawAsLines();
             }
-            else if (Style == GridStyleUTM.Points)
+            else if (Style == GridStyleUTM.Point)
             {
                 DrawAsPoints();
             }

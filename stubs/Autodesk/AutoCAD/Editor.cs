@@ -83,7 +83,7 @@ namespace Autodesk.AutoCAD.EditorInput
             var m = (Message ?? "").TrimStart('\r', '\n');
             if (AppendKeywordsToMessage && Keywords.Count > 0) m += " " + Keywords.GetDisplayString(false);
             if (DefaultText != null) m += " <" + DefaultText + ">";
-            return m + ":";
+            return m;
         }
     }
 
@@ -396,7 +396,7 @@ namespace Autodesk.AutoCAD.EditorInput
                 if (e == null) { Retry("*Invalid selection*"); continue; }
                 if (!options.Allows(e)) { Retry(options.RejectMessage); continue; }
                 Point3d picked;
-                try { picked = e.GeometricExtents.MinPoint; } catch (Runtime.Exception) { picked = default(Point3d); }
+                try { picked = e.GeometricExtents.MinPoint; } catch (System.Exception) { picked = default(Point3d); }
                 return new PromptEntityResult(PromptStatus.OK, "", e.ObjectId, picked);
             }
         }
@@ -408,7 +408,7 @@ namespace Autodesk.AutoCAD.EditorInput
         {
             while (true)
             {
-                var s = Ask(options.MessageForAdding + ":");
+                var s = Ask(options.MessageForAdding);
                 if (s == null) return new PromptSelectionResult(PromptStatus.Cancel, null);
                 var parts = s.Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries);
                 if (parts.Length == 0) return new PromptSelectionResult(PromptStatus.Error, null);

@@ -28,6 +28,8 @@ namespace StandIn.Host
         private static readonly HashSet<Assembly> Scanned = new HashSet<Assembly>();
         private static readonly List<IExtensionApplication> Applications = new List<IExtensionApplication>();
         private static bool _watching;
+        private static readonly Queue<Assembly> Pending = new Queue<Assembly>();
+        private static bool _scanning;
 
         public static IReadOnlyDictionary<string, CommandEntry> Commands => Registered;
 
@@ -62,12 +64,23 @@ namespace StandIn.Host
         private static void Scan(Assembly assembly)
         {
             if (!Scanned.Add(assembly)) return;
+            // An assembly loaded while another is scanned (one that it references) is scanned after it: under Mono the scan
+            // of a WPF library leaves its types unloadable, which would hide the commands of a plug-in built on it.
+            if (_scanning) { Pending.Enqueue(assembly); return; }
+            _scanning = true;
+            try { ScanNow(assembly); while (Pending.Count > 0) ScanNow(Pending.Dequeue()); }
+            finally { _scanning = false; }
+        }
+
+        private static void ScanNow(Assembly assembly)
+        {
             Type[] types;
             try { types = assembly.GetExportedTypes(); }
             catch (ReflectionTypeLoadException e) { types = e.Types.Where(t => t != null && t.IsPublic).ToArray(); }
+            types = types.Where(Loadable).ToArray();
             foreach (var type in types)
             {
-                foreach (var m in type.GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.Instance | BindingFlags.DeclaredOnly))
+                foreach (var m in type.GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.Instance | BindingFlags.DeclaredOnly).Where(Readable))
                 {
                     foreach (var c in m.GetCustomAttributes<CommandMethodAttribute>())
                         Register(new CommandEntry(c.GlobalName, m, false));
@@ -81,6 +94,25 @@ namespace StandIn.Host
                 Applications.Add(app);
                 Guarded(app.Initialize);
             }
+        }
+
+        /// <summary>False for a type or method that names an assembly this runtime lacks (WPF under Mono): it holds no command.</summary>
+        private static bool Loadable(Type t)
+        {
+            try
+            {
+                t.GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.Instance | BindingFlags.DeclaredOnly);
+                typeof(IExtensionApplication).IsAssignableFrom(t);
+                return true;
+            }
+            catch (TypeLoadException) { return false; }
+        }
+
+        private static bool Readable(MethodInfo m)
+        {
+            try { m.GetCustomAttributes<CommandMethodAttribute>(); return true; }
+            catch (FileNotFoundException) { return false; }
+            catch (TypeLoadException) { return false; }
         }
 
         private static void Register(CommandEntry entry)

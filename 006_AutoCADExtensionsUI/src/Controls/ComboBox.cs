@@ -8,6 +8,10 @@ using Autodesk.AutoCAD.DatabaseServices;
 
 namespace AutoCAD.Extensions.UI.Controls
 {
+    /// <summary>
+    /// Selectable ComboBox for DbObjects
+    /// </summary>
+    /// <typeparam name="T"> DbObject </typeparam>
     public abstract class ComboBox<T> : System.Windows.Controls.ComboBox
         where T : DBObject
     {
@@ -41,11 +45,17 @@ namespace AutoCAD.Extensions.UI.Controls
             }
         }
 
+        /// <summary>
+        /// Get the container for ComboBoxItems.
+        /// </summary>
         protected override DependencyObject GetContainerForItemOverride()
         {
             return _selectDBObject.GetContainerForComboBoxItemOverride();
         }
 
+        /// <summary>
+        /// Prepare the container with the ObjectId as base for the content.
+        /// </summary>
         protected override void PrepareContainerForItemOverride(
             DependencyObject element, object item)
         {

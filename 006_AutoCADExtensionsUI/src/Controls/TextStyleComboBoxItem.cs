@@ -9,6 +9,11 @@ namespace AutoCAD.Extensions.UI.Controls
 {
     public class TextStyleComboBoxItem : ComboBoxItem<TextStyleTableRecord>
     {
+        static TextStyleComboBoxItem()
+        {
+            UpdateMetadata(typeof(TextStyleComboBoxItem));
+        }
+
         public TextStyleComboBoxItem(ObjectId<TextStyleTableRecord> textStyleId) : base(textStyleId, new SelectedTextStyle())
         {
 

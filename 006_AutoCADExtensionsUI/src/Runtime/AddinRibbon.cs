@@ -21,7 +21,7 @@ namespace AutoCAD.Extensions.UI.Runtime
 
         public RibbonPanel AddinPanel => _addinPanel ?? (_addinPanel = CreateAddinPanel());
 
-        private IEnumerable<RibbonTab> AddinTabs { get; set; }
+        private IEnumerable<RibbonTab> AddinTabs { get; set; } = Enumerable.Empty<RibbonTab>();
 
         public IEnumerable<AddinTabAttribute> AddinTabIds => _addin.AddinAssembly.GetAddinTabIds().DefaultIfEmpty(_addin.DefaultAddinTabId);
 

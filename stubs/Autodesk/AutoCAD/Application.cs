@@ -99,6 +99,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
         {
             ["CPROFILE"] = "<<Unnamed Profile>>",
             ["TOOLTIPS"] = (short)1,
+            ["COLORTHEME"] = (short)1,
             ["SCREENSIZE"] = new Geometry.Point2d(1280, 800),
             ["DWGPREFIX"] = "",
             ["DWGNAME"] = "",

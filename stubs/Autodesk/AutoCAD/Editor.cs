@@ -281,7 +281,7 @@ namespace Autodesk.AutoCAD.EditorInput
                 if (s.Length == 0) return new PromptPointResult(PromptStatus.None, "", default(Point3d));
                 var k = options.Keywords.Match(s);
                 if (k != null) return new PromptPointResult(PromptStatus.Keyword, k.GlobalName, default(Point3d));
-                if (TryParsePoint(s, out var p)) return new PromptPointResult(PromptStatus.OK, "", p);
+                if (TryParsePoint(s, out var p)) { OnPointMonitor(p); return new PromptPointResult(PromptStatus.OK, "", p); }
                 if (options.AllowArbitraryInput) return new PromptPointResult(PromptStatus.Keyword, s, default(Point3d));
                 Retry("Invalid point.");
             }

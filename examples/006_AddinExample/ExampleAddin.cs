@@ -5,12 +5,12 @@ using Autodesk.AutoCAD.Runtime;
 using Autodesk.Windows;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
-[assembly: AddinTab(AddinTabId.CK_Apps)]
+[assembly: AddinTab("ID_Examples", AddinTabTitle = "Examples")]
 
 namespace AddinExample
 {
     /// <summary>
-    /// The add-in: on Initialize it puts its panel, with one button for the command below, on the tab "CK Apps".
+    /// The add-in: on Initialize it puts its panel, with one button for the command below, on its own tab "Examples".
     /// </summary>
     public class ExampleAddin : AutoCADAddin
     {

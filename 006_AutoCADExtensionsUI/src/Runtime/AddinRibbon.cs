@@ -46,6 +46,7 @@ namespace AutoCAD.Extensions.UI.Runtime
             var methods = from type in _addin.AddinAssembly.ExportedTypes
                           from method in type.GetMethods()
                           where method.GetCustomAttributes<AbstractRibbonButtonAttribute>().Count() == 1
+                          orderby method.GetCustomAttribute<AbstractRibbonButtonAttribute>()
                           select method;
 
             var normalMethods = methods.Where(m => !m.GetCustomAttribute<AbstractRibbonButtonAttribute>().InSlideOut).ToArray();
@@ -74,6 +75,10 @@ namespace AutoCAD.Extensions.UI.Runtime
 
         public virtual void CreateRibbon()
         {
+            // A new panel, with the images of the current theme, takes the place of the one shown.
+            Dispose();
+            _addinPanel = null;
+
             var addedTabs = RibbonServices.RibbonPaletteSet.RibbonControl.Tabs
                 .Where(builtin => AddinTabIds.Any(declared => builtin.Id == declared.AddinTabId)).ToHashSet();
 

@@ -30,7 +30,7 @@ namespace CIVIL_FFCC_FENROVEL.NAP
                 double getAzimuth(double X, double Y)
                 {
                     Vector3d vector = alignment.GetFirstDerivative(new Point3d(X, Y, 0));
-                    double angle = vector.GetAngleTo(new Vector3d(0, 1, 0));
+                    double angle = (System.Math.Atan2(vector.X, vector.Y) + 2 * System.Math.PI) % (2 * System.Math.PI);
                     return System.Math.Round(180 * angle / System.Math.PI, 4);
                 }
                 int i = alignment.Entities.FirstEntity;

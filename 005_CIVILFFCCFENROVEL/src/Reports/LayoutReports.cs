@@ -26,7 +26,7 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                 double getAzimut(double X, double Y)
                 {
                     Vector3d normal = alignment.GetFirstDerivative(new Point3d(X, Y, 0));
-                    double radianes = normal.GetAngleTo(new Vector3d(0, 1, 0));
+                    double radianes = (Math.Atan2(normal.X, normal.Y) + 2 * Math.PI) % (2 * Math.PI);
                     return 180 * radianes / Math.PI;
                 }
 
@@ -173,7 +173,7 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                 double getAzimut(double X, double Y)
                 {
                     Vector3d normal = alignment.GetFirstDerivative(new Point3d(X, Y, 0));
-                    double radianes = normal.GetAngleTo(new Vector3d(0, 1, 0));
+                    double radianes = (Math.Atan2(normal.X, normal.Y) + 2 * Math.PI) % (2 * Math.PI);
                     return 180 * radianes / Math.PI;
                 }
 

@@ -27,7 +27,7 @@ namespace CIVIL_FFCC_FENROVEL.Utils
             switch (result)
             {
                 case RESULT.ALIGNMENT_ERROR_GENERIC:
-                    msg = ERRORMESSAGE.MSG_NO_RAIL;
+                    msg = ERRORMESSAGE.ALIGNMENT_ERROR_GENERIC;
                     break;
                 case RESULT.ALIGNMENT_NULL:
                     msg = ERRORMESSAGE.MSG_ALIGN_NULL;
@@ -39,10 +39,13 @@ namespace CIVIL_FFCC_FENROVEL.Utils
                     msg = ERRORMESSAGE.MSG_NO_CANT;
                     break;
                 case RESULT.PROFILE_ERROR_GENERIC:
-                    msg = ERRORMESSAGE.MSG_UNKOWN_ENTITY;
+                    msg = ERRORMESSAGE.PROFILE_ERROR_GENERIC;
                     break;
                 case RESULT.PROFILE_NULL:
                     msg = ERRORMESSAGE.MSG_PROFILE_NULL;
+                    break;
+                case RESULT.UNKOWN_ENTITY:
+                    msg = ERRORMESSAGE.MSG_UNKOWN_ENTITY;
                     break;
             }
             return msg;

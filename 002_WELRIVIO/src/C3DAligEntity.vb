@@ -60,6 +60,21 @@ Public Class C3DAligEntity
     Public Property StartStation As Double
     Public Property oAlignmentEntity As Autodesk.Civil.DatabaseServices.AlignmentEntity
     Public Property LSub As List(Of C3DAligSubEntity)
+    ''' <summary>
+    ''' One C3DAligSubEntity per sub-entity, in the entity's order; the entity starts where its first
+    ''' sub-entity does.
+    ''' </summary>
+    Public Sub New(ByVal oEnt As Autodesk.Civil.DatabaseServices.AlignmentEntity)
+        oAlignmentEntity = oEnt
+        EntityId = oEnt.EntityId.ToString
+        EntityType = oEnt.EntityType.ToString
+        SusEntityCount = oEnt.SubEntityCount
+        LSub = New List(Of C3DAligSubEntity)
+        For i As Integer = 0 To oEnt.SubEntityCount - 1
+            LSub.Add(New C3DAligSubEntity(oEnt.Item(i)))
+        Next
+        If LSub.Count > 0 Then StartStation = oEnt.Item(0).StartStation
+    End Sub
     Public Function SubEntity_DameOrden() As List(Of C3DAligSubEntity)
         ' Sorts on the API's numeric StartStation, not on this class's formatted text, so 100
         ' comes after 20.

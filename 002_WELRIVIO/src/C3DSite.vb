@@ -14,10 +14,9 @@ Imports Autodesk.Civil.DatabaseServices
 Public Class C3DSite
 
     ''' <summary>
-    ''' Shared by every instance, so building a new C3DSite empties and refills it and it only holds
-    ''' the lines of the site built last.
+    ''' The feature lines of this site.
     ''' </summary>
-    Public Shared Property LFl As List(Of C3DFeatureLine) = New List(Of C3DFeatureLine)
+    Public Property LFl As List(Of C3DFeatureLine) = New List(Of C3DFeatureLine)
     Public Property oSiteId As ObjectId = ObjectId.Null
     Public Property DisplayName As String = ""
     Public Property Name As String = ""

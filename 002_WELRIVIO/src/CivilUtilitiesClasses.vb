@@ -40,13 +40,11 @@ Public Class C3DFeatureLine
         GradeMin = oFl.MinGrade
         LC3DPt.Clear()
         Dim Lpts As Point3dCollection = oFl.GetPoints(Autodesk.Civil.FeatureLinePointType.ElevationPoint)
-        ' i is a curve parameter passed to the point constructor, not a list position.
-        For i As Double = 0 To Lpts.Count + 1
+        ' i is a curve parameter passed to the point constructor, not a list position: one for each
+        ' point of the line, the last one at its end.
+        For i As Double = 0 To PointCount - 1
             LC3DPt.Add(New C3DPoint3D(i, oFl))
         Next
-        Dim Pt1 As New C3DPoint3D With {.Elevacion = ElevMax, .FeatureLineId = FeatureLineId, .Longitud = 0, .Station = 0}
-        Dim Pt2 As New C3DPoint3D With {.Elevacion = ElevMax, .FeatureLineId = FeatureLineId, .Longitud = 0, .Station = Largo3D}
-        LC3DPt.Add(Pt2)
 
         ' OrderBy copies references only, so the lengths set below change the same objects
         ' held in LC3DPt.
@@ -150,14 +148,14 @@ Public Class C3DPoint3D
     End Sub
 
     Public Function FeatureLinePoint_DameArrayDatos() As String()
-        ' Columns: station, relative elevation, elevation, length, grade out, grade in.
+        ' Columns: station, relative elevation, elevation, length, grade in (back), grade out (ahead).
         ' "0+000.00" turns 1234.5 into "1+234.50". "0.00%" turns 0.025 into "2.50%".
         Return {Station.ToString("0+000.00") + "m",
                             ElevacionRelativa.ToString("0.000") + "m",
                             Elevacion.ToString("0.000") + "m",
                             Longitud.ToString("0.000") + "m",
-                            PendienteOut.ToString("0.00%"),
-                            PendienteIn.ToString("0.00%")
+                            PendienteIn.ToString("0.00%"),
+                            PendienteOut.ToString("0.00%")
                           }
     End Function
 End Class

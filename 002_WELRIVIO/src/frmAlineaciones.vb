@@ -112,11 +112,11 @@ Public Class frmAlineaciones
         Dim sFich As String = IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.ActiveDocument.FullName, "Alineaciones.xlsx")
         Try
             ' A workbook still open would block the delete and the writes that follow.
-            If Utiles.Fichero_EstaAbierto(sFich) Then
+            If WELVIDEX.Extensions.IsOpen(sFich) Then
                 Utiles.Process_Close("EXCEL")
             End If
             If IO.File.Exists(sFich) Then
-                If Not Utiles.Fichero_EstaAbierto(sFich) Then
+                If Not WELVIDEX.Extensions.IsOpen(sFich) Then
                     Try
                         ' A failed delete is ignored, so the old file stays and is written over
                         ' instead of being copied fresh from the template.

@@ -32,8 +32,15 @@ Partial Class frmBiblioteca
         Me.Label3 = New System.Windows.Forms.Label()
         Me.txtBuscar = New System.Windows.Forms.TextBox()
         Me.btnBuscar = New System.Windows.Forms.Button()
+        Me.components = New System.ComponentModel.Container()
+        Me.limage = New System.Windows.Forms.ImageList(Me.components)
         CType(Me.pbDwg, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
+        '
+        'limage
+        '
+        Me.limage.Images.Add("CarpetaCerrada", My.Resources.Resources.CarpetaCerrada)
+        Me.limage.Images.Add("Dwg", My.Resources.Resources.Dwg)
         '
         'tvDwg
         '
@@ -149,4 +156,5 @@ Partial Class frmBiblioteca
     Friend WithEvents Label3 As Label
     Friend WithEvents txtBuscar As TextBox
     Friend WithEvents btnBuscar As Button
+    Friend WithEvents limage As ImageList
 End Class

@@ -3,14 +3,18 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.Civil.DatabaseServices
-Imports WELRIVIO.CONFIGURACION
-Imports WELRIVIO.WELVIDEX
-Imports WELRIVIO.WELVIDEX.Utiles
+Imports CONFIGURACION
+Imports WELVIDEX
+Imports WELVIDEX.Utiles
 Imports ClosedXML
 
 
 Public Class frmLineasCaracteristicas
-  
+  ''' <summary>
+  ''' The feature lines of every site listed in the tree.
+  ''' </summary>
+  Private LFl As New List(Of C3DFeatureLine)
+
   Private Sub frmAlineaciones_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
     If frmLc IsNot Nothing Then
       frmLc = Nothing
@@ -27,6 +31,7 @@ Public Class frmLineasCaracteristicas
 
   Public Sub LineasCaracteristicasRellena()
     tvLineasC.Nodes.Clear()
+    LFl.Clear()
     Dim lLc As List(Of FeatureLine) = C3DAlineacion.C3D_Corridor_DameFeatureLines
     Dim lSites As List(Of Site) = C3DAlineacion.C3D_Site_DameSites
     For Each oSite As Site In lSites
@@ -34,6 +39,7 @@ Public Class frmLineasCaracteristicas
       If oC3dSite Is Nothing Then
         Continue For
       End If
+      LFl.AddRange(oC3dSite.LFl)
       'Site
       'FeatureLine
       For Each oLc As C3DFeatureLine In oC3dSite.C3DFeatureLine_DameOrden
@@ -41,7 +47,7 @@ Public Class frmLineasCaracteristicas
         Dim n As String = oLc.Name
         oNode.Name = n
         oNode.Text = n
-        ' The ObjectId in Tag is the only link used to find the line again in C3DSite.LFl.
+        ' The ObjectId in Tag is the only link used to find the line again in LFl.
         oNode.Tag = oLc.FeatureLineId
         ' Nodes are keyed by name. A feature line whose name is already in the tree is not added,
         ' so it is neither shown nor exported.
@@ -73,7 +79,7 @@ Public Class frmLineasCaracteristicas
     Me.dgvDatos.Columns.Clear()
     ' If the id is not found, the label keeps the previous line's text while the grid is already
     ' empty.
-    Dim oC3DFL As C3DFeatureLine = C3DSite.LFl.Find(Function(x) x.FeatureLineId = CType(e.Node.Tag, ObjectId))
+    Dim oC3DFL As C3DFeatureLine = LFl.Find(Function(x) x.FeatureLineId = CType(e.Node.Tag, ObjectId))
     If oC3DFL Is Nothing Then Exit Sub
     Me.lblDatos.Text = ""
     Me.lblDatos.Text += "Nombre:      " & oC3DFL.Name & vbCrLf
@@ -88,7 +94,7 @@ Public Class frmLineasCaracteristicas
     btnInforme.Enabled = False
     dgvDatos.Rows.Clear()
     dgvDatos.Columns.Clear()
-    Dim oLc As C3DFeatureLine = C3DSite.LFl.Find(Function(x) x.FeatureLineId = CType(Me.tvLineasC.SelectedNode.Tag, ObjectId))
+    Dim oLc As C3DFeatureLine = LFl.Find(Function(x) x.FeatureLineId = CType(Me.tvLineasC.SelectedNode.Tag, ObjectId))
     If oLc Is Nothing Then Exit Sub
     pbDatos.Value = 0
     pbDatos.Maximum = 100
@@ -150,16 +156,16 @@ Public Class frmLineasCaracteristicas
     dgvDatos.Columns.Clear()
 
     Dim encastellano As Boolean = Me.rbSpanis.Checked
-    ' ChangeExtension swaps only the last extension, so "Tramo.dwg" becomes "Tramo.Peraltes.xlsx"
-    ' beside the drawing.
+    ' ChangeExtension swaps only the last extension, so "Tramo.dwg" becomes
+    ' "Tramo.LineasCaracteristicas.xlsx" beside the drawing.
     Dim fl As String = IO.Path.ChangeExtension(Application.AcadApplication.ActiveDocument.FullName, _
-                                                                          "Peraltes.xlsx")
+                                                                          "LineasCaracteristicas.xlsx")
     Try
       ' An open workbook cannot be deleted and replaced, so Excel is closed before the old copy is
       ' removed.
-      If Utiles.Fichero_EstaAbierto(fl) Then Call Utiles.Process_Close("EXCEL")
+      If WELVIDEX.Extensions.IsOpen(fl) Then Call Utiles.Process_Close("EXCEL")
       If IO.File.Exists(fl) Then
-        If Not Utiles.Fichero_EstaAbierto(fl) Then
+        If Not WELVIDEX.Extensions.IsOpen(fl) Then
           Try
             IO.File.Delete(fl)
           Catch ex As Exception
@@ -183,8 +189,8 @@ Public Class frmLineasCaracteristicas
     End If
     ' This counts every row written: one header row per line plus one row per point. Lines of 10
     ' and 15 points give 2 + 25 = 27.
-    Dim nTotal As Integer = C3DSite.LFl.Count
-    For Each oLc As C3DFeatureLine In C3DSite.LFl
+    Dim nTotal As Integer = LFl.Count
+    For Each oLc As C3DFeatureLine In LFl
       nTotal += oLc.LC3DPt.Count
       System.Windows.Forms.Application.DoEvents()
     Next
@@ -194,7 +200,7 @@ Public Class frmLineasCaracteristicas
     ' Sheets are 1-based, and there is one sheet per tree node in tree order.
     Dim nH As Integer = 1
     For Each dr As TreeNode In Me.tvLineasC.Nodes
-      Dim oLc As C3DFeatureLine = C3DSite.LFl.Find(Function(x) x.FeatureLineId = CType(dr.Tag, ObjectId))
+      Dim oLc As C3DFeatureLine = LFl.Find(Function(x) x.FeatureLineId = CType(dr.Tag, ObjectId))
       If oLc Is Nothing Then Exit Sub
 
       'Ponemos nombre a la hoja según alineacion encontrada

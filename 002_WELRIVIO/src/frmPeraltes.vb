@@ -8,8 +8,8 @@ Public Class frmPeraltes
 
 
     Private Sub frmAlineaciones_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        If frmAl IsNot Nothing Then
-            frmAl = Nothing
+        If frmPe IsNot Nothing Then
+            frmPe = Nothing
         End If
 
         Me.oAlig = Nothing
@@ -143,13 +143,13 @@ Public Class frmPeraltes
         ' The spreadsheet sits beside the drawing: "Eje.dwg" becomes "Eje.Peraltes.xlsx".
         Dim ficheroExcel As String = System.IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.ActiveDocument.FullName, "Peraltes.xlsx")
         Try
-            If Utiles.Fichero_EstaAbierto(ficheroExcel) = True Then
+            If WELVIDEX.Extensions.IsOpen(ficheroExcel) = True Then
                 Utiles.Process_Close("EXCEL")
             End If
 
             ' A failed delete is ignored. The old file then stays, the copy below is skipped, and
             ' the export writes over its sheets.
-            If System.IO.File.Exists(ficheroExcel) AndAlso Utiles.Fichero_EstaAbierto(ficheroExcel) = False Then
+            If System.IO.File.Exists(ficheroExcel) AndAlso WELVIDEX.Extensions.IsOpen(ficheroExcel) = False Then
                 Try
                     System.IO.File.Delete(ficheroExcel)
                 Catch ex As System.Exception

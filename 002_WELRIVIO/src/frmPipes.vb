@@ -212,12 +212,12 @@ Public Class frmPipes
         Try
             ' The workbook must not be held open, because it is deleted, recreated from the
             ' template and rewritten sheet by sheet below.
-            If WELVIDEX.Utiles.Fichero_EstaAbierto(stExcel) Then
+            If WELVIDEX.Extensions.IsOpen(stExcel) Then
                 WELVIDEX.Utiles.Process_Close("EXCEL")
             End If
             ' If the delete fails, the old workbook stays in place, the template copy below is
             ' skipped, and the export writes over the previous file's sheets.
-            If System.IO.File.Exists(stExcel) AndAlso Not WELVIDEX.Utiles.Fichero_EstaAbierto(stExcel) Then
+            If System.IO.File.Exists(stExcel) AndAlso Not WELVIDEX.Extensions.IsOpen(stExcel) Then
                 Try
                     System.IO.File.Delete(stExcel)
                 Catch ex As System.Exception

@@ -120,8 +120,8 @@ Public Class frmSolidos
 
         ' Closing Excel releases the lock so the old workbook can be deleted. If deletion fails,
         ' the template is not copied and the old workbook is overwritten cell by cell.
-        If WELVIDEX.Utiles.Fichero_EstaAbierto(ľLibro) Then WELVIDEX.Utiles.Process_Close("EXCEL")
-        If IO.File.Exists(ľLibro) AndAlso Not WELVIDEX.Utiles.Fichero_EstaAbierto(ľLibro) Then
+        If WELVIDEX.Extensions.IsOpen(ľLibro) Then WELVIDEX.Utiles.Process_Close("EXCEL")
+        If IO.File.Exists(ľLibro) AndAlso Not WELVIDEX.Extensions.IsOpen(ľLibro) Then
             Try
                 IO.File.Delete(ľLibro)
             Catch ex As Exception

@@ -17,6 +17,9 @@ namespace StandIn.Host
         public static int Main(string[] args)
         {
             string drawing = null, save = null;
+            // An exception that escapes a window's event is reported on the command line, and the window goes on.
+            Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException);
+            Application.ThreadException += (s, e) => Session.Write("; error: " + e.Exception.GetType().FullName + ": " + e.Exception.Message + Environment.NewLine);
             var plugins = new List<string>();
             for (int i = 0; i < args.Length; i++)
             {

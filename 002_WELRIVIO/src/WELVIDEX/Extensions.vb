@@ -11,6 +11,7 @@ Public Module Extensions
     ''' </summary>
     Private sC As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function RadToGra(ByVal radianes As Double) As Double
         Return radianes * 180 / Math.PI
     End Function

@@ -76,7 +76,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public virtual Point3d EndPoint { get => GetPointAtParameter(EndParam); set => throw new NotSupportedException(); }
         public virtual double StartParam => 0;
         public virtual double EndParam => 1;
-        public virtual bool Closed => false;
+        public virtual bool Closed { get => false; set => throw new NotSupportedException(); }
         public virtual double Area => 0;
 
         public virtual Point3d GetPointAtParameter(double value) => throw new NotSupportedException(GetType().Name);

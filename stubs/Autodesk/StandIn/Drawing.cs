@@ -47,6 +47,13 @@ namespace StandIn
         public static Database Read(string json)
         {
             var db = new Database();
+            ReadInto(db, json);
+            return db;
+        }
+
+        /// <summary>Reads a drawing into a database just made.</summary>
+        internal static void ReadInto(Database db, string json)
+        {
             var previous = Loading;
             Loading = db;
             try
@@ -54,7 +61,6 @@ namespace StandIn
                 foreach (JObject jo in JArray.Parse(json)) AddTop(db, jo);
             }
             finally { Loading = previous; }
-            return db;
         }
 
         private static void AddTop(Database db, JObject jo)

@@ -150,9 +150,9 @@ Public Class C3DPipe
         Me.endstr = es.Name
         Me.endnor = es.Northing.ToString("#0.0000") & "m"
         Me.endeas = es.Easting.ToString("#0.0000") & "m"
-        Me.endinv = (Me.oPi.EndPoint.Z - Me.oPi.OuterDiameterOrWidth / 2).ToString("#0.000") & "m"
+        Me.endinv = (Me.oPi.EndPoint.Z - Me.oPi.InnerDiameterOrWidth / 2).ToString("#0.000") & "m"
         Me.endcen = Me.oPi.EndPoint.Z.ToString("#0.000") & "m"
-        Me.endcro = (Me.oPi.EndPoint.Z + Me.oPi.OuterDiameterOrWidth / 2).ToString("#0.000") & "m"
+        Me.endcro = (Me.oPi.EndPoint.Z + Me.oPi.InnerDiameterOrWidth / 2).ToString("#0.000") & "m"
         es = Nothing
         'length 2d
         Me.length2d = Me.oPi.Length2D.ToString("#0.000") & "m"

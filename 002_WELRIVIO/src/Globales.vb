@@ -13,6 +13,7 @@ Public Module Globales
     Public frmLc As frmLineasCaracteristicas
     Public frmPi As frmPipes
     Public frmS As frmSigns
+    Public frmBi As frmBiblioteca
 
     ''' <summary>
     ''' Settings of the settings file: Log writes the log, ImagenBloques saves each library drawing's preview as a PNG.

@@ -22,6 +22,7 @@ Public Class frmBiblioteca
     End Sub
 
     Private Sub frmBiblioteca_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        frmBi = Nothing
     End Sub
 
     Private Sub tvDwg_Carga(dirroot As String, nodes As TreeNodeCollection, Optional nivel1 As String = "*", Optional busco As String = "*")

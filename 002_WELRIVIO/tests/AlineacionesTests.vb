@@ -32,6 +32,7 @@ Public Class AlineacionesTests
     <Fact>
     Public Sub TheCommandsRefuseTheBlockEditorAndDoNothingWithNoDrawing()
         Dim visto As String = Nothing
+        frmAl = Nothing
         StandIn.BlockEditor.IsOpen = True
         Try
             Dialogs.AnswerMessageBox(Sub(c, t) visto = t)

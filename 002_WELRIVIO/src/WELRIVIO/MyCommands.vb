@@ -118,6 +118,21 @@ Public Class MyCommands
         AcAp.ShowModelessDialog(AcAp.MainWindow.Handle, frmS, True)
 
     End Sub
+    <CommandMethod("WELVIDEX", "WELRIVIOBIBLIOTECA", "WELRIVIOBIBLIOTECA", CommandFlags.Modal)>
+    Public Sub WELRIVIOBIBLIOTECA()
+        If AXDocM.Count = 0 Then Exit Sub
+        If Autodesk.AutoCAD.Internal.AcAeUtilities.IsInBlockEditor Then MsgBox("Utilidad no permitida en Editor de Bloques...") : Exit Sub
+        If frmBi IsNot Nothing Then
+            frmBi.Close()
+            frmBi = Nothing
+        End If
+        frmBi = New frmBiblioteca
+        frmBi.Visible = True
+        frmBi.WindowState = FormWindowState.Normal
+        frmBi.StartPosition = FormStartPosition.CenterParent
+        AcAp.ShowModelessDialog(AcAp.MainWindow.Handle, frmBi, True)
+
+    End Sub
     <CommandMethod("MyGroup", "MyCommand", "MyCommandLocal", CommandFlags.Modal)>
     Public Sub MyCommand() ' This method can have any name
 

@@ -29,7 +29,9 @@ Public MustInherit Class Prueba
             f.Close()
         Next
         Dim dm = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
-        dm.Remove(dm.MdiActiveDocument)
+        While dm.Count > 0
+            dm.Remove(dm.MdiActiveDocument)
+        End While
         Thread.CurrentThread.CurrentCulture = _cultura
         Directory.Delete(Carpeta, True)
     End Sub

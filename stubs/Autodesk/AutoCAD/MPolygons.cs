@@ -1,21 +1,10 @@
 // Stand-in for the AutoCAD / Civil 3D API (MPolygon of Autodesk.AutoCAD.DatabaseServices): written from what the project calls.
-using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 using Autodesk.AutoCAD.Geometry;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public partial class IntegerCollection : IEnumerable<int>
-    {
-        private readonly List<int> _items = new List<int>();
-        public int Count => _items.Count;
-        public int this[int index] => _items[index];
-        public int Add(int value) { _items.Add(value); return _items.Count - 1; }
-        public IEnumerator<int> GetEnumerator() => _items.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => _items.GetEnumerator();
-    }
-
     /// <summary>A polygon of loops taken from closed polylines (their vertices joined by straight sides).</summary>
     public partial class MPolygon : Entity
     {

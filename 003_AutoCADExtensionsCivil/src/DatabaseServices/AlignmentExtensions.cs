@@ -312,7 +312,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                     nameof(Alignment.Name)
                 );
 
-        public static PromptEntityIdResult<Alignment> PickOffsetAlignment(ObjectId<Alignment> baseAlignment, string message, bool onlyDynamicUpdate) =>
+        public static PromptEntityIdResult<Alignment> PickOffsetAlignment(this ObjectId<Alignment> baseAlignment, string message, bool onlyDynamicUpdate) =>
             Application.DocumentManager.CurrentDocument.Editor.GetEntityId<Alignment>
                 (
                     message,
@@ -502,11 +502,9 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
             public AlignmentPerpendicular(Alignment alignment)
             {
                 _alignment = alignment;
-                Perpendicular = new Line
-                {
-                    ColorIndex = 1
-                };
+                Perpendicular = new Line();
                 Perpendicular.SetDatabaseDefaults();
+                Perpendicular.ColorIndex = 1;
             }
 
             public AlignmentPerpendicular(Alignment alignment, Station referenceStation) : this(alignment)

@@ -47,9 +47,9 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
 
             double newAngle;
 
-            if (angle < arc.GetStartAngle())
+            if (angle < Math.Min(arc.GetStartAngle(), arc.GetEndAngle()))
                 newAngle = angle + Math.PI * 2.0;
-            else if (angle > arc.GetEndAngle())
+            else if (angle > Math.Max(arc.GetStartAngle(), arc.GetEndAngle()))
                 newAngle = angle - Math.PI * 2.0;
             else
                 newAngle = angle;

@@ -61,7 +61,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
             if (double.IsNegativeInfinity(Value))
                 return "-∞";
 
-            var numberFormat = Settings.GetNumberFormatInfo(NumberFormatInfo.GetInstance(formatProvider));
+            var numberFormat = Settings.GetNumberFormatInfo((NumberFormatInfo)NumberFormatInfo.GetInstance(formatProvider).Clone());
 
             switch (Unit)
             {
@@ -74,7 +74,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                         double min = Math.Truncate((degree - deg) * 60);
                         double sec = (degree - deg - min / 60) * 3600;
 
-                        return $"{deg.ToString(DropLeadingZerosForDegrees ? "##0" : "000")}° {min.ToString(DropLeadingZerosForDegrees ? "#0" : "00")}' {sec.ToString((DropLeadingZerosForDegrees ? "#0" : "00") + "." + new string('0', Settings.Precision.Value))}'\"'";
+                        return $"{deg.ToString(DropLeadingZerosForDegrees ? "##0" : "000")}° {min.ToString(DropLeadingZerosForDegrees ? "#0" : "00")}' {sec.ToString((DropLeadingZerosForDegrees ? "#0" : "00") + "." + new string('0', Settings.Precision.Value))}\"";
                     }
 
                     return $"{degree.ToString(format, numberFormat)} °";

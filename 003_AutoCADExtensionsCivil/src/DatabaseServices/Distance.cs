@@ -75,7 +75,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
             if (IsNan)
                 return string.Empty;
 
-            var numberFormat = Settings.GetNumberFormatInfo(NumberFormatInfo.GetInstance(formatProvider));
+            var numberFormat = Settings.GetNumberFormatInfo((NumberFormatInfo)NumberFormatInfo.GetInstance(formatProvider).Clone());
             string r = Value.ToString(format, numberFormat) + (addUnit ? " " + UnitSymbol : "");
 
             return r;

@@ -52,7 +52,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
             if (IsNan)
                 return string.Empty;
 
-            var numberFormat = Settings.GetNumberFormatInfo(NumberFormatInfo.GetInstance(formatProvider));
+            var numberFormat = Settings.GetNumberFormatInfo((NumberFormatInfo)NumberFormatInfo.GetInstance(formatProvider).Clone());
             var r = string.Empty;
             switch (GradeFormat)
             {

@@ -24,10 +24,7 @@ namespace AutoCAD.Extensions.Civil.UI
 
         public DependencyObject GetContainerForComboBoxItemOverride() => new AlignmentComboBoxItem(ObjectId<Alignment>.Null);
 
-        public DependencyObject GetContainerForListBoxItemOverride()
-        {
-            throw new NotSupportedException();
-        }
+        public DependencyObject GetContainerForListBoxItemOverride() => new AlignmentListBoxItem(ObjectId<Alignment>.Null);
 
         public void PrepareContainerForItemOverride(ISelectDBObjectItem<Alignment> element, ObjectId<Alignment> item)
         {
@@ -249,7 +246,10 @@ namespace AutoCAD.Extensions.Civil.UI
 
         #region Constructor
 
-        public AlignmentListBox() : base(new SelectAlignment())
+        public AlignmentListBox() : base(new SelectAlignment
+        {
+            AllowedTypes = (FlaggedAlignmentType)AllowedTypesProperty.DefaultMetadata.DefaultValue
+        })
         {
         }
 

@@ -18,10 +18,7 @@ namespace AutoCAD.Extensions.Civil.UI
 
         public DependencyObject GetContainerForComboBoxItemOverride() => new CorridorComboBoxItem(ObjectId<Corridor>.Null);
 
-        public DependencyObject GetContainerForListBoxItemOverride()
-        {
-            throw new NotSupportedException();
-        }
+        public DependencyObject GetContainerForListBoxItemOverride() => new CorridorListBoxItem(ObjectId<Corridor>.Null);
 
         public void PrepareContainerForItemOverride(ISelectDBObjectItem<Corridor> element, ObjectId<Corridor> item)
         {

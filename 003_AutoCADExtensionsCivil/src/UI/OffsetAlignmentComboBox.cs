@@ -68,7 +68,7 @@ namespace AutoCAD.Extensions.Civil.UI
         }
         static OffsetAlignmentComboBox()
         {
-            UpdateMetadata(typeof(AlignmentComboBox));
+            UpdateMetadata(typeof(OffsetAlignmentComboBox));
         }
     }
 }

@@ -2,6 +2,7 @@ using AutoCAD.Extensions.Civil.DatabaseServices;
 using AutoCAD.Extensions.Civil.Properties;
 using AutoCAD.Extensions.EditorInput;
 using AutoCAD.Extensions.UI.Controls;
+using Autodesk.AutoCAD.EditorInput;
 using Autodesk.Civil.DatabaseServices;
 using System.Windows;
 using System.Windows.Controls;
@@ -18,7 +19,7 @@ namespace AutoCAD.Extensions.Civil.UI
         }
 
         public static readonly DependencyProperty PickMessageProperty =
-              DependencyProperty.Register("PickMessage", typeof(string), typeof(OffsetAlignmentPicker), new PropertyMetadata(Resources.PickOffsetAlignment));
+              DependencyProperty.Register("PickMessage", typeof(string), typeof(OffsetAlignmentPicker), new PropertyMetadata(Properties.Resources.PickOffsetAlignment));
 
 
         static OffsetAlignmentPicker()

@@ -9,6 +9,7 @@ using AutoCAD.Extensions.Civil.DatabaseServices;
 using AutoCAD.Extensions.Civil.Properties;
 using AutoCAD.Extensions.DatabaseServices;
 using Xceed.Wpf.Toolkit;
+using Station = AutoCAD.Extensions.Civil.DatabaseServices.Station;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
 namespace AutoCAD.Extensions.Civil.UI

@@ -18,7 +18,7 @@ namespace AutoCAD.Extensions.Civil.UI
 
         public DependencyObject GetContainerForListBoxItemOverride()
         {
-            throw new System.NotSupportedException();
+            return new ProfileListBoxItem(ObjectId<Profile>.Null);
         }
 
         public void PrepareContainerForItemOverride(ISelectDBObjectItem<Profile> element, ObjectId<Profile> item)

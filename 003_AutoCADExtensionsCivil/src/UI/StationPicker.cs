@@ -7,6 +7,7 @@ using Autodesk.Civil.DatabaseServices;
 using System.Windows;
 using System.Windows.Controls;
 using Xceed.Wpf.Toolkit;
+using Station = AutoCAD.Extensions.Civil.DatabaseServices.Station;
 
 namespace AutoCAD.Extensions.Civil.UI
 {

@@ -3,6 +3,7 @@ using AutoCAD.Extensions.DatabaseServices;
 using Autodesk.Civil.DatabaseServices;
 using System.Windows;
 using Xceed.Wpf.Toolkit;
+using Station = AutoCAD.Extensions.Civil.DatabaseServices.Station;
 
 namespace AutoCAD.Extensions.Civil.UI
 {

@@ -1,7 +1,8 @@
 // Stand-in for the AutoCAD / Civil 3D API (alignment entities of Autodesk.Civil.DatabaseServices): written from what the project calls.
 // Geometry: every sub-entity is a line, an arc or a clothoid spiral, laid out end to end from the alignment's start
 // point and direction; its curvature goes linearly from its start value to its end value (positive turns left).
-// Directions are radians counter-clockwise from the X axis.
+// Directions are radians counter-clockwise from the X axis; StartDirection and EndDirection give them as the callers read
+// them: azimuths, radians clockwise from north (the Y axis).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -47,8 +48,8 @@ namespace Autodesk.Civil.DatabaseServices
         public double EndStation => Start + Length;
         public Point2d StartPoint => Origin;
         public Point2d EndPoint => PointAt(Length);
-        public double StartDirection => Normalize(Direction0);
-        public double EndDirection => Normalize(DirectionAt(Length));
+        public double StartDirection => Normalize(Math.PI / 2 - Direction0);
+        public double EndDirection => Normalize(Math.PI / 2 - DirectionAt(Length));
 
         internal double CurvatureAt(double s) => StartCurvature + (EndCurvature - StartCurvature) * (Length == 0 ? 0 : s / Length);
         internal double DirectionAt(double s) => Direction0 + StartCurvature * s + (EndCurvature - StartCurvature) * (Length == 0 ? 0 : s * s / (2 * Length));

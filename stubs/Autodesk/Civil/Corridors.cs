@@ -32,10 +32,14 @@ namespace Autodesk.Civil.DatabaseServices
         public List<Baseline> Baselines { get; private set; } = new List<Baseline>();
     }
 
-    public partial class Baseline
+    public abstract partial class BaseBaseline
     {
         [JsonProperty]
         public ObjectId AlignmentId { get; set; }
+    }
+
+    public partial class Baseline : BaseBaseline
+    {
         [JsonProperty]
         public ObjectId FeatureLineId { get; set; }
         public bool IsFeatureLineBased() => !FeatureLineId.IsNull;

@@ -15,10 +15,10 @@ Public Class AlineacionesTests
         Dim filas As List(Of String()) = Rejilla(Control(Of DataGridView)(f, "dgvDatos"))
         Assert.Equal(6, filas.Count)
         Assert.Equal(16, filas(0).Length)
-        Assert.Equal({"1", "1", "Line", "100.000m", "0.000g", "0+0.00m", "0+100.00m", "", "", "", "", "", "", "", "", ""}, filas(1))
+        Assert.Equal({"1", "1", "Line", "100.000m", "90.000g", "0+0.00m", "0+100.00m", "", "", "", "", "", "", "", "", ""}, filas(1))
         Assert.Equal({"2.1", "2", "Spiral", "40.000m", "", "0+100.00m", "0+140.00m", "", "InCurve", "'Infinity", "200.000m", "39.960m", "1.332m", "13.346m", "26.681m", "Clothoid"}, filas(2))
         Assert.Equal({"2.2", "2", "Arc", "60.000m", "", "0+140.00m", "0+200.00m", "200.000m"}, filas(3).Take(8))
-        Assert.Equal({"3", "3", "Line", "80.000m", "28.648g"}, filas(5).Take(5))
+        Assert.Equal({"3", "3", "Line", "80.000m", "61.352g"}, filas(5).Take(5))
 
         Informe(f)
         Dim libro As String = Path.Combine(Carpeta, "002_WELRIVIO.Alineaciones.xlsx")

@@ -2,6 +2,9 @@ using System;
 using System.Windows.Forms;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Runtime;
+using CIVIL_FFCC_FENROVEL.C3DUtils;
+using CIVIL_FFCC_FENROVEL.Constants;
+using CIVIL_GALIBO_FENROVEL.Utils;
 using GALTERIX.C3DUtils;
 using GALTERIX.Constants;
 using GALTERIX.Forms;
@@ -58,25 +61,25 @@ namespace GALTERIX
                     if (!VerifyAlignment.IsRail(alignmentId))
                     {
                         //Muestra el mensaje de ERROR si el alineamiento no es un FERROCARRIL
-                        MessageBox.Show(MSG.ALIGN_NOT_RAIL, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        MessageBox.Show(ERRORMESSAGE.MSG_NO_RAIL, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
                         return;
                     }
                 }
                 else
                 {
                     //Muestra el mensaje de ERROR si no se ha seleccionado un alineamiento
-                    MessageBox.Show(MSG.ALIGN_NULL, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    MessageBox.Show(ERRORMESSAGE.MSG_ALIGN_NULL, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
                     return;
                 }
 
                 // Seleccionar la rasante del alineamiento
-                ObjectId profileId = SelectProfile.GetId(alignmentId);
+                ObjectId profileId = SelectProfile.GetId(alignmentId) ?? ObjectId.Null;
 
                 //Validación
                 if (profileId == ObjectId.Null)
                 {
                     //Muestra el mensaje de ERROR si no se ha seleccionando una rasante
-                    MessageBox.Show(MSG.PROF_NULL, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    MessageBox.Show(ERRORMESSAGE.MSG_PROFILE_NULL, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
                     return;
                 }
 
@@ -103,40 +106,40 @@ namespace GALTERIX
                     case TrackGaugeType.STANDAR:
                         //Base3 (fuertes) son 6 y dependen del perfil de gálibo   
                         gaugeRefShape = new GaugeShape(Bref[gaugeOptions.GaugeShapeType], 12); //Base3(x6) + Zero + Base2(x5)
-                        GaugeShapeFillCoordinates.Fill(gaugeRefShape, gaugeOptions.GaugeShapeType, Gauge.Constants.StandardGaugeRefShape.B, Gauge.Constants.StandardGaugeRefShape.H);
+                        GaugeShapeFillCoordinates.Fill(gaugeRefShape, gaugeOptions.GaugeShapeType, Gauge.Constants.StandardGaugeRefShape.W, Gauge.Constants.StandardGaugeRefShape.H);
                         parameters = new StandardParameters();
 
                         gaugeRefElecShape = new GaugeShape(2, 6); //Base1(x2)
 
                         //Rellenar las referencias verticales del gálibo
                         GaugeShapeFillCoordinates.Fill(gaugeRefElecShape,
-                                gaugeOptions.AnchoPantografo, Gauge.Constants.StandardElecGaugeRefShape.B,
+                                gaugeOptions.AnchoPantografo, Gauge.Constants.StandardElecGaugeRefShape.W,
                                 Gauge.Constants.StandardElecGaugeRefShape.H);
                         break;
 
                     case TrackGaugeType.IBERICO:
                         gaugeRefShape = new GaugeShape(Href[gaugeOptions.GaugeShapeType], 12);
-                        GaugeShapeFillCoordinates.Fill(gaugeRefShape, gaugeOptions.GaugeShapeType, Gauge.Constants.IbericGaugeRefShape.B, Gauge.Constants.IbericGaugeRefShape.H);
+                        GaugeShapeFillCoordinates.Fill(gaugeRefShape, gaugeOptions.GaugeShapeType, Gauge.Constants.IbericGaugeRefShape.W, Gauge.Constants.IbericGaugeRefShape.H);
                         parameters = new IbericParameters();
 
                         gaugeRefElecShape = new GaugeShape(2, 6); //Base1(x2)
 
                         //Rellenar las referencias verticales del gálibo
                         GaugeShapeFillCoordinates.Fill(gaugeRefElecShape,
-                                gaugeOptions.AnchoPantografo, Gauge.Constants.IbericElecGaugeRefShape.B,
+                                gaugeOptions.AnchoPantografo, Gauge.Constants.IbericElecGaugeRefShape.W,
                                 Gauge.Constants.IbericElecGaugeRefShape.H);
                         break;
 
                     case TrackGaugeType.METRICO:
                         gaugeRefShape = new GaugeShape(Bgref[gaugeOptions.GaugeShapeType], 12);
-                        GaugeShapeFillCoordinates.Fill(gaugeRefShape, gaugeOptions.GaugeShapeType, Gauge.Constants.MetricGaugeRefShape.B, Gauge.Constants.MetricGaugeRefShape.H);
+                        GaugeShapeFillCoordinates.Fill(gaugeRefShape, gaugeOptions.GaugeShapeType, Gauge.Constants.MetricGaugeRefShape.W, Gauge.Constants.MetricGaugeRefShape.H);
                         parameters = new MetricParameters();
 
                         gaugeRefElecShape = new GaugeShape(2, 6); //Base1(x2)
 
                         //Rellenar las referencias verticales del gálibo
                         GaugeShapeFillCoordinates.Fill(gaugeRefElecShape,
-                                gaugeOptions.AnchoPantografo, Gauge.Constants.MetricElecGaugeRefShape.B,
+                                gaugeOptions.AnchoPantografo, Gauge.Constants.MetricElecGaugeRefShape.W,
                                 Gauge.Constants.MetricElecGaugeRefShape.H);
                         break;
 
@@ -184,7 +187,7 @@ namespace GALTERIX
                 if (frmGaliboViewer.ShowDialog() == DialogResult.OK)
                 {
                     //Crear la estructura del conjunto    
-                    ObjectId assemblyId = CreateAssembly.Create(C3DUtils.NameBuilder.Get(gaugeOptions));
+                    ObjectId assemblyId = CreateAssembly.Create(NameBuilder.Get(gaugeRefShape, gaugeOptions));
 
                     //GENERAL
                     {

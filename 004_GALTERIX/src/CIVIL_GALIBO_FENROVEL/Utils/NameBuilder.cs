@@ -7,7 +7,7 @@ namespace CIVIL_GALIBO_FENROVEL.Utils
         public static string Get(GaugeShape contorno, GaugeOptions options)
         {
             //string
-            string strType = options.GaugeShapeType == 0 ? "LIMITE" + " - " : "NOMINAL" + " - ";
+            string strType = options.GaugeType == 0 ? "LIMITE" + " - " : "NOMINAL" + " - ";
             
             //Result
             return "GALIBO - " + strType + options.Station.ToString();

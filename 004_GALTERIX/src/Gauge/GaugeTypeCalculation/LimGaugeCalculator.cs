@@ -25,6 +25,7 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
             }
 
             J[3] = sign * System.Math.Sqrt(a);
+            sign = Sign;
 
             a = System.Math.Pow(p[0], 2) - System.Math.Pow(p[1], 2);
             if (a < 0)
@@ -56,6 +57,7 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
             }
 
             V[1] = sign * System.Math.Sqrt(a);
+            sign = Sign;
 
             a = System.Math.Pow(p[0], 2) - System.Math.Pow(p[2], 2) - System.Math.Pow(p[3], 2) - System.Math.Pow(p[4], 2) - System.Math.Pow(p[5], 2);
             if (a < 0)

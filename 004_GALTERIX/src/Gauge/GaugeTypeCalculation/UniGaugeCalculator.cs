@@ -145,8 +145,8 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
                 gaugeOptions.Velocity = 3.6 * System.Math.Sqrt(9.8100 * gaugeOptions.Radius * (gaugeOptions.Cant + gaugeOptions.CantDef) / _parameters.L);   // km/h
 
                 var DHRV = _baseCalculator.Get_DHRV(gaugeOptions.Kv);
-                var DHPTD = _baseCalculator.Get_HPTD(gaugeOptions.GaugeType, y0, x0, gaugeOptions.Cant);
-                var DHPTI = _baseCalculator.Get_HPTI(gaugeOptions.GaugeType, y0, x0, gaugeOptions.CantDef);
+                var DHPTD = _baseCalculator.Get_HPTD(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.Cant);
+                var DHPTI = _baseCalculator.Get_HPTI(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.CantDef);
                 var DHGN = _baseCalculator.Get_TN(gaugeOptions.TrackType);
                 var DHGCi = _baseCalculator.Get_DHGCi(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.TrackType, gaugeOptions.Velocity);
                 var DHGCa = _baseCalculator.Get_DHGCa(gaugeOptions.GaugeShapeType, y0, x0, gaugeOptions.TrackType, gaugeOptions.Velocity);

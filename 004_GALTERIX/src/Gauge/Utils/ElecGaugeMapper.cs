@@ -3,6 +3,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.Civil.DatabaseServices;
 using Autodesk.Civil.Runtime;
 using GALTERIX.Gauge.Models;
+using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
 namespace GALTERIX.Gauge.Utils;
 

@@ -4,6 +4,7 @@ using Autodesk.Civil.DatabaseServices;
 using Autodesk.Civil.Runtime;
 using GALTERIX.Gauge.Common;
 using GALTERIX.Gauge.Models;
+using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 
 namespace GALTERIX.Gauge.Utils;
 

@@ -23,7 +23,7 @@ public static class GaugeSelector
 
         gaugeObjectId = hasSubAssemblie
             ? objectId
-            : civilDoc.SubassemblyCollection.ImportSACSubassembly("Contorno_9", pktFile, new Point3d(0, 0, 0));
+            : civilDoc.SubassemblyCollection.ImportSACSubassembly("Galibo", pktFile, new Point3d(0, 0, 0));
 
         return gaugeObjectId;
     }
@@ -42,7 +42,7 @@ public static class GaugeSelector
 
         elecGaugeObjectId = hasSubAssemblie
             ? objectId
-            : civilDoc.SubassemblyCollection.ImportSACSubassembly("Contorno_0", pktFile, new Point3d(0, 0, 0));
+            : civilDoc.SubassemblyCollection.ImportSACSubassembly("Electrico", pktFile, new Point3d(0, 0, 0));
 
         return elecGaugeObjectId;
     }

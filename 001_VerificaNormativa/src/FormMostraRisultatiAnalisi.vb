@@ -16,7 +16,7 @@ Public Class FormMostraRisultatiAnalisi
     Private Sub TreeView1_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
         AggiornaRTBox(e.Node)
 
-        e.Node.BackColor = Color.FromArgb(RGB(10, 36, 106))
+        e.Node.BackColor = Color.FromArgb(10, 36, 106)
         e.Node.ForeColor = Color.White
     End Sub
 
@@ -76,58 +76,58 @@ Public Class FormMostraRisultatiAnalisi
             Select Case myNode.Text.ToUpper
                 ' The first eight rules stop at the first match, so the nearest matching node
                 ' wins.
-                Case "Longitud minima rettifilo".ToUpper
+                Case "Longitud minima recta".ToUpper, "Longitud mínima de la recta".ToUpper
 
                     Stream = GetRTFfile("Rettilineo_L_Min.rtf")
 
                     Exit Do
 
-                Case "Longitud massima rettifilo".ToUpper
+                Case "Longitud máxima de la recta".ToUpper
                     Stream = GetRTFfile("Rettilineo_L_Max.rtf")
                     Exit Do
 
 
-                Case "Relazione rettifilo <-> curve".ToUpper
+                Case "Relación recta <-> curva".ToUpper
 
                     Stream = GetRTFfile("Relazione_rettifilo_curve.rtf")
                     Exit Do
 
-                Case "Sviluppo minimo curva".ToUpper
+                Case "Desarrollo mínimo de la curva".ToUpper, "Longitud mínima de la curva".ToUpper
 
                     Stream = GetRTFfile("Sviluppo_minimo_curva.rtf")
                     Exit Do
 
-                Case "Raggio minimo curva".ToUpper
+                Case "Radio mínimo de la curva".ToUpper
 
                     Stream = GetRTFfile("Raggio_minimo_curva.rtf")
                     Exit Do
 
-                Case "Limitazione del contraccolpo".ToUpper
+                Case "Limitación de la aceleración centrífuga".ToUpper, "Limitación de la aceleración centrífuga simplificada".ToUpper
 
                     Stream = GetRTFfile("Limitazione_contraccolpo.rtf")
                     Exit Do
 
 
-                Case "Criterio Ottico".ToUpper
+                Case "Criterio de visibilidad".ToUpper
 
                     Stream = GetRTFfile("Criterio_Ottico.rtf")
                     Exit Do
 
                 ' The remaining rules do not leave the loop, so a matching ancestor further up
                 ' replaces the stream chosen here.
-                Case "Campo di utilizzazione clotoidi".ToUpper
+                Case "Campo de uso de clotoide".ToUpper, "Campo de uso de la clotoide".ToUpper, "Campo de utilización de clotoide".ToUpper, "Campo de utilización de la clotoide".ToUpper
 
                     Stream = GetRTFfile("Campo_utilizzazione_clotoidi.rtf")
 
-                Case "Allargamento in curva".ToUpper
+                Case "Alargamiento en curva".ToUpper
 
                     Stream = GetRTFfile("Allargamento_in_Curva.rtf")
 
-                Case "Limitazione del rollio".ToUpper
+                Case "Limitación por transición del peralte".ToUpper
 
                     Stream = GetRTFfile("Criterio_Limitazione_Rollio.rtf")
 
-                Case "Rettilineo non seguito da una curva a raggio variabile".ToUpper, "Curva circolare non seguita da una curva a raggio variabile".ToUpper
+                Case "Recta no seguida por una curva de radio variable".ToUpper, "Curva circular no seguida por una curva de radio variable".ToUpper
 
                     Stream = GetRTFfile("Necessita_clotoidi.rtf")
 

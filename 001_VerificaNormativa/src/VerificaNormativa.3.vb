@@ -38,13 +38,13 @@ Partial Public Class VerificaNormativa
         Dim velMax As Double = 0.0
 
 
-        ' Without a speed profile, only design speeds whose station lies inside [startStation,
-        ' endStation] count. A speed set before startStation and still in force is ignored, and
-        ' the result is 0 if none fall inside.
+        ' Without a speed profile, every design speed in force somewhere in [startStation,
+        ' endStation] counts: those set inside it and the one still in force at startStation. The
+        ' result is 0 only when the alignment has no design speed there.
         If m_ProfiloVel Is Nothing Then
 
             For j% = 0 To (m_Alignment.DesignSpeeds.Count - 1)
-                If (m_Alignment.DesignSpeeds(j).Station >= startStation And m_Alignment.DesignSpeeds(j).Station <= endStation) Then
+                If (m_Alignment.DesignSpeeds(j).Station <= endStation And (j = m_Alignment.DesignSpeeds.Count - 1 OrElse m_Alignment.DesignSpeeds(j + 1).Station > startStation)) Then
                     If m_Alignment.DesignSpeeds(j).Value > velMax Then
                         velMax = m_Alignment.DesignSpeeds(j).Value
                     End If
@@ -325,9 +325,9 @@ Partial Public Class VerificaNormativa
                     Dim j As Double = 18 * Ln / speed
                     Dim A_min As Double = 0.0
                     If Not Double.IsInfinity(Rin) And Not Double.IsInfinity(Rout) Then
-                        ' Both ends curved, as with a spiral between two arcs. The curvature
-                        ' difference 1/Rin - 1/Rout takes the place of a single radius.
-                        A_min = Math.Sqrt((Ln * (rc1 + rc2)) / ((1 / Rin - 1 / Rout) * j / 100))
+                        ' Both ends curved, as with a spiral between two arcs. The size of the
+                        ' curvature difference |1/Rin - 1/Rout| takes the place of a single radius.
+                        A_min = Math.Sqrt((Ln * (rc1 + rc2)) / (Math.Abs(1 / Rin - 1 / Rout) * j / 100))
                     Else
                         Dim R As Double
                         If Not Double.IsInfinity(Rin) Then

@@ -98,7 +98,7 @@ Partial Public Class VerificaNormativa
             IconaNodo(ChildNode.Parent, "WARNING")
             IconaNodo(ChildNode.Parent.Parent, "WARNING")
             writer.WriteLine("**NO** > " & tmp)
-        Catch ex As Exception
+        Catch ex As System.Exception
             ' Any failure in the lookups returns False without adding a node or a report line.
             ' This cannot be told apart from a detected problem.
             Return False
@@ -172,7 +172,7 @@ Partial Public Class VerificaNormativa
                     Dim mysc As Autodesk.Civil.DatabaseServices.AlignmentSTS = Entity
                     Dim SpiralIn As Autodesk.Civil.DatabaseServices.AlignmentSubEntitySpiral = mysc.SpiralIn
                     Return 1
-                Catch ex As Exception
+                Catch ex As System.Exception
                     ScriviMsgRigaComando("Entidad ID=" & Entity.EntityId & " es un tipo no soportado")
                     Return -1
                 End Try
@@ -182,7 +182,7 @@ Partial Public Class VerificaNormativa
                     Dim mysc As Autodesk.Civil.DatabaseServices.AlignmentSCS = Entity
                     Dim SpiralIn As Autodesk.Civil.DatabaseServices.AlignmentSubEntitySpiral = mysc.SpiralIn
                     Return 1
-                Catch ex As Exception
+                Catch ex As System.Exception
                     ScriviMsgRigaComando("Entidad ID=" & Entity.EntityId & " es un tipo no soportado")
                     Return -1
                 End Try

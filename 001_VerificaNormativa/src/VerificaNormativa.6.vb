@@ -116,7 +116,7 @@ Partial Public Class VerificaNormativa
             For tableIdx As Integer = 0 To xmlNodeList.Count - 1
 
                 ' tabella... trova il nome
-                nomeTabella(tableIdx) = xmlNodeList(tableIdx).Attributes.Item("name").InnerText
+                nomeTabella(tableIdx) = xmlNodeList(tableIdx).Attributes("name").InnerText
 
                 myWriter.WriteLine(nomeTabella(tableIdx))
 
@@ -141,9 +141,9 @@ Partial Public Class VerificaNormativa
 
                     ' per ciascun elemento in una tabella...
                     For elemIdx As Integer = 0 To 1
-                        myWriter.WriteLine("   velocidad={0} radio_minimo={1}", xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes.Item("speed").InnerText, xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes.Item("radius").InnerText)
-                        minMaxRadiusData((2 * elemIdx) + 0, tableIdx) = Convert.ToDouble(xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes.Item("speed").InnerText)
-                        minMaxRadiusData((2 * elemIdx) + 1, tableIdx) = Convert.ToDouble(xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes.Item("radius").InnerText)
+                        myWriter.WriteLine("   velocidad={0} radio_minimo={1}", xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes("speed").InnerText, xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes("radius").InnerText)
+                        minMaxRadiusData((2 * elemIdx) + 0, tableIdx) = Convert.ToDouble(xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes("speed").InnerText)
+                        minMaxRadiusData((2 * elemIdx) + 1, tableIdx) = Convert.ToDouble(xmlNodeList(tableIdx).ChildNodes(elemIdx).Attributes("radius").InnerText)
                     Next elemIdx
 
                     ' swap if speed idx 0 is greater than idx 2

@@ -51,9 +51,18 @@ namespace StandIn.Host
             {
                 _watching = true;
                 AppDomain.CurrentDomain.AssemblyLoad += (s, e) => { if (UsesHost(e.LoadedAssembly)) Scan(e.LoadedAssembly); };
+                AppDomain.CurrentDomain.AssemblyResolve += BesidePlugIns;
             }
             Scan(assembly);
             return assembly;
+        }
+
+        /// <summary>An assembly that a plug-in asks for in another version: the one beside a plug-in, as a binding redirect would give.</summary>
+        private static Assembly BesidePlugIns(object sender, ResolveEventArgs e)
+        {
+            var name = new AssemblyName(e.Name).Name;
+            var file = Scanned.Where(a => !a.IsDynamic && a.Location != "").Select(a => Path.Combine(Path.GetDirectoryName(a.Location), name + ".dll")).FirstOrDefault(File.Exists);
+            return file == null ? null : Assembly.LoadFrom(file);
         }
 
         private static bool UsesHost(Assembly a) =>

@@ -399,8 +399,8 @@ Partial Public Class VerificaNormativa
 
 
     ''' <summary>
-    ''' The first call builds the form, icons and palette. Later calls only clear the tree. Returns
-    ''' True when the palette already existed.
+    ''' The first call builds the form, icons and palette. Later calls clear the tree. Every call
+    ''' shows the alignment's name. Returns True when the palette already existed.
     ''' </summary>
     Public Function FormRisultatiAnalisi_Prepara() As Boolean
         Dim fs_EsisteGia As Boolean = False
@@ -435,9 +435,6 @@ Partial Public Class VerificaNormativa
             myImages.Images.Add("BLUE_WARNING", GetIcon("blue_warning.ico"))
             myPalette.TreeView1.ImageList = myImages
 
-            ' m_Alignment must be set before the first call, because its Name is read here.
-            myPalette.TextBoxNomeTracciato.Text = m_Alignment.Name
-
             ' Mostra finestra
             m_PaletteSet_ProfileCheck.Icon = GetIcon("ESPAÑA.ico")
             m_PaletteSet_ProfileCheck.Dock = DockSides.None
@@ -452,6 +449,8 @@ Partial Public Class VerificaNormativa
             myPalette.TreeView1.Nodes.Clear()
 
         End If
+        ' m_Alignment must be set before each call, because its Name is read here.
+        myPalette.TextBoxNomeTracciato.Text = m_Alignment.Name
         Return fs_EsisteGia
     End Function
 

@@ -100,6 +100,7 @@ Public Class VerificaNormativaTests
         Assert.Contains("Nombre del alineamiento: Eje Secundario", text)
         Assert.Contains("> Velocidad = 80, Velocidad Máxima = 60Km/h", ElementOf(text, "1"))
         Assert.Contains("**NO** > Radio de la curva inferior al mínimo (R=150m menor a R_min=178m", ElementOf(text, "4"))
+        Assert.Equal("Eje Secundario", PaletteControl(Of TextBox)("TextBoxNomeTracciato").Text)
         Dim tree = PaletteControl(Of TreeView)("TreeView1")
         Assert.Equal({"1 - Recta", "2 - Curva circular", "3.1 - Curva de radio variable", "3* - Verificar la presencia de una flecha o una elipse falsa",
                       "3.3 - Curva de radio variable", "4 - Curva circular", "5.1 - Curva de radio variable"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))

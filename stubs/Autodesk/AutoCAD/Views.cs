@@ -1,4 +1,6 @@
 // Stand-in for the AutoCAD / Civil 3D API (the current view: ViewTableRecord, Editor.GetCurrentView): written from what the project calls.
+using System;
+using System.Globalization;
 using System.Linq;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
@@ -40,6 +42,12 @@ namespace Autodesk.AutoCAD.EditorInput
 
         /// <summary>A copy of the view the drawing is shown in; the first one looks down at the origin.</summary>
         public ViewTableRecord GetCurrentView() => (_view ?? new ViewTableRecord()).Copy();
-        public void SetCurrentView(ViewTableRecord value) { _view = value.Copy(); }
+        /// <summary>Keeps a copy of the view; the host has no drawing window, so it tells the new view on the command line.</summary>
+        public void SetCurrentView(ViewTableRecord value)
+        {
+            _view = value.Copy();
+            StandIn.Session.Write(string.Format(CultureInfo.InvariantCulture, "{0}View: center ({1:0.###},{2:0.###}), width {3:0.###}, height {4:0.###}{0}",
+                Environment.NewLine, value.CenterPoint.X, value.CenterPoint.Y, value.Width, value.Height));
+        }
     }
 }

@@ -1,6 +1,4 @@
 Imports System.Reflection
-Imports System.Reflection.Emit
-Imports Autodesk.AutoCAD.Runtime
 Imports CONFIGURACION
 Imports WELRIVIO
 
@@ -35,34 +33,10 @@ Public Class ArranqueTests
     End Sub
 
     <Fact>
-    Public Sub VerificaNormativaIsLoadedOnlyWhenItIsBesideTheAddIn()
-        Dim dll As String = Path.Combine(Conf._appfolder, "VerificaNormativa.dll")
-        Dim propia As Boolean = Not File.Exists(dll)
-        If propia Then
-            Call New SOLID3DPNG.MyPlugin().Initialize()
-            Assert.DoesNotContain(AppDomain.CurrentDomain.GetAssemblies(), Function(a) a.GetName.Name = "VerificaNormativa")
-            HazVerificaNormativa(dll)
-        End If
-        Try
-            Call New SOLID3DPNG.MyPlugin().Initialize()
-            Assert.True(AutoCADHost.Commands.ContainsKey("VerificaNormativa"))
-        Finally
-            If propia Then File.Delete(dll)
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' Writes an assembly VerificaNormativa.dll with a command VerificaNormativa, for when part 001's isn't there.
-    ''' </summary>
-    Private Sub HazVerificaNormativa(dll As String)
-        Dim ab = AppDomain.CurrentDomain.DefineDynamicAssembly(New AssemblyName("VerificaNormativa"), AssemblyBuilderAccess.Save, Carpeta)
-        Dim tb = ab.DefineDynamicModule("VerificaNormativa", "VerificaNormativa.dll").DefineType("Comandos", TypeAttributes.Public)
-        Dim mb = tb.DefineMethod("VerificaNormativa", MethodAttributes.Public Or MethodAttributes.Static)
-        mb.GetILGenerator().Emit(OpCodes.Ret)
-        mb.SetCustomAttribute(New CustomAttributeBuilder(GetType(CommandMethodAttribute).GetConstructor({GetType(String)}), {"VerificaNormativa"}))
-        tb.CreateType()
-        ab.Save("VerificaNormativa.dll")
-        File.Copy(Path.Combine(Carpeta, "VerificaNormativa.dll"), dll)
+    Public Sub TheStartUpLoadsVerificaNormativaFromBesideTheAddIn()
+        Dim vn As Assembly = AppDomain.CurrentDomain.GetAssemblies().Single(Function(a) a.GetName.Name = "VerificaNormativa")
+        Assert.Equal(Path.Combine(Conf._appfolder, "VerificaNormativa.dll"), vn.Location)
+        Assert.True(AutoCADHost.Commands.ContainsKey("VerificaNormativa"))
     End Sub
 
     <Fact>

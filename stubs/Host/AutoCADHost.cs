@@ -53,10 +53,6 @@ namespace StandIn.Host
             {
                 _watching = true;
                 AppDomain.CurrentDomain.AssemblyLoad += (s, e) => { if (UsesHost(e.LoadedAssembly)) Scan(e.LoadedAssembly); };
-                // An assembly asked for by name (a resource reader, say) is also looked for beside the plug-ins loaded.
-                AppDomain.CurrentDomain.AssemblyResolve += (s, e) => Scanned.Where(a => !a.IsDynamic && a.Location != "")
-                    .Select(a => Path.Combine(Path.GetDirectoryName(a.Location), new AssemblyName(e.Name).Name + ".dll"))
-                    .Where(File.Exists).Select(Assembly.LoadFrom).FirstOrDefault();
             }
             Scan(assembly);
             return assembly;

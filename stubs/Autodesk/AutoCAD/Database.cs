@@ -233,6 +233,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         /// <summary>Every object of the drawing, erased ones included, in the order they were added.</summary>
         public IEnumerable<DBObject> Objects => _objects;
 
+        /// <summary>The ids of the drawing's live objects of type T (those the test holds for), in drawing order.</summary>
+        internal ObjectIdCollection IdsOf<T>(Func<T, bool> which = null) where T : DBObject =>
+            new ObjectIdCollection(_objects.OfType<T>().Where(o => !o.IsErased && (which == null || which(o))).Select(o => o.ObjectId));
+
         internal DBObject Find(long handle) => _byHandle.TryGetValue(handle, out var o) ? o : null;
 
         public ObjectId GetObjectId(bool createIfNotFound, Handle objHandle, int reserved)

@@ -255,7 +255,7 @@ namespace Autodesk.Civil.DatabaseServices
         }
 
         public ObjectIdCollection GetProfileIds() =>
-            new ObjectIdCollection(_db == null ? Enumerable.Empty<ObjectId>() : _db.Objects.OfType<Profile>().Where(p => !p.IsErased && p.AlignmentId == ObjectId).Select(p => p.ObjectId));
+            _db == null ? new ObjectIdCollection() : _db.IdsOf<Profile>(p => p.AlignmentId == ObjectId);
 
         // As a curve: the parameter is the distance from the alignment's start.
         public override double EndParam => Length;

@@ -41,7 +41,7 @@ namespace Autodesk.Civil.DatabaseServices
         }
 
         public IEnumerator<ObjectId> GetEnumerator() =>
-            Database.Objects.OfType<T>().Where(o => !o.IsErased).Select(o => o.ObjectId).GetEnumerator();
+            Database.IdsOf<T>().GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
 

@@ -32,8 +32,7 @@ namespace Autodesk.Civil.ApplicationServices
         }
 
         /// <summary>The ids of the drawing's live objects of type T, in drawing order.</summary>
-        internal ObjectIdCollection IdsOf<T>() where T : DBObject =>
-            new ObjectIdCollection(Database.Objects.OfType<T>().Where(o => !o.IsErased).Select(o => o.ObjectId));
+        internal ObjectIdCollection IdsOf<T>() where T : DBObject => Database.IdsOf<T>();
     }
 }
 

@@ -24,16 +24,13 @@ namespace Autodesk.Civil.DatabaseServices
     {
         [JsonProperty(Order = -6)]
         public string Name { get; set; } = "";
-        public ObjectIdCollection GetPipeIds() => Parts.Of<Pipe>(this, p => p.NetworkId);
-        public ObjectIdCollection GetStructureIds() => Parts.Of<Structure>(this, p => p.NetworkId);
+        public ObjectIdCollection GetPipeIds() => Database.IdsOf<Pipe>(p => p.NetworkId == ObjectId);
+        public ObjectIdCollection GetStructureIds() => Database.IdsOf<Structure>(p => p.NetworkId == ObjectId);
     }
 
-    /// <summary>What gravity and pressure networks share: finding a network's parts, and a pipe's slope and bearing.</summary>
+    /// <summary>What gravity and pressure pipes share: their slope and bearing.</summary>
     internal static class Parts
     {
-        internal static ObjectIdCollection Of<T>(DBObject network, Func<T, ObjectId> networkOf) where T : DBObject =>
-            new ObjectIdCollection(network.Database.Objects.OfType<T>().Where(p => !p.IsErased && networkOf(p) == network.ObjectId).Select(p => p.ObjectId));
-
         /// <summary>Rise over run, from the start to the end.</summary>
         internal static double Slope(Point3d start, Point3d end)
         {
@@ -149,7 +146,7 @@ namespace Autodesk.Civil.DatabaseServices
             get
             {
                 var id = ObjectId;
-                return Database.Objects.OfType<Pipe>().Count(p => !p.IsErased && (p.StartStructureId == id || p.EndStructureId == id));
+                return Database.IdsOf<Pipe>(p => p.StartStructureId == id || p.EndStructureId == id).Count;
             }
         }
 

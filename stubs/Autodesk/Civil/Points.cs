@@ -82,6 +82,6 @@ namespace Autodesk.Civil.DatabaseServices
         private PointDescriptionKeySetCollection(IEnumerable<ObjectId> ids) : base(ids) { }
 
         public static PointDescriptionKeySetCollection GetPointDescriptionKeySets(Database database) =>
-            new PointDescriptionKeySetCollection(database.Objects.OfType<PointDescriptionKeySet>().Where(s => !s.IsErased).Select(s => s.ObjectId));
+            new PointDescriptionKeySetCollection(database.IdsOf<PointDescriptionKeySet>());
     }
 }

@@ -24,9 +24,9 @@ namespace Autodesk.Civil.DatabaseServices
         [JsonProperty(Order = -6)]
         public string Name { get; set; } = "";
         public string DisplayName => Name;
-        public ObjectIdCollection GetPipeIds() => Parts.Of<PressurePipe>(this, p => p.NetworkId);
-        public ObjectIdCollection GetFittingIds() => Parts.Of<PressureFitting>(this, p => p.NetworkId);
-        public ObjectIdCollection GetAppurtenanceIds() => Parts.Of<PressureAppurtenance>(this, p => p.NetworkId);
+        public ObjectIdCollection GetPipeIds() => Database.IdsOf<PressurePipe>(p => p.NetworkId == ObjectId);
+        public ObjectIdCollection GetFittingIds() => Database.IdsOf<PressureFitting>(p => p.NetworkId == ObjectId);
+        public ObjectIdCollection GetAppurtenanceIds() => Database.IdsOf<PressureAppurtenance>(p => p.NetworkId == ObjectId);
     }
 
     public partial class PressurePartProperty

@@ -37,7 +37,7 @@ namespace Autodesk.Civil.DatabaseServices
         public ObjectIdCollection GetFeatureLineIds()
         {
             var id = ObjectId;
-            return new ObjectIdCollection(Database.Objects.OfType<FeatureLine>().Where(f => !f.IsErased && f.SiteId == id).Select(f => f.ObjectId));
+            return Database.IdsOf<FeatureLine>(f => f.SiteId == id);
         }
     }
 

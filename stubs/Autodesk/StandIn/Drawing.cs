@@ -127,14 +127,17 @@ namespace StandIn
         {
             if (string.IsNullOrEmpty(name)) throw new JsonSerializationException("An object of the drawing has no \"type\"");
             if (name == "Database") return typeof(Database);
-            var found = StubAssembly.GetTypes().Where(t => (t.Name == name || t.FullName == name) && baseType.IsAssignableFrom(t) && !t.IsAbstract).ToList();
+            var found = ConcreteTypes.Where(t => (t.Name == name || t.FullName == name) && baseType.IsAssignableFrom(t)).ToList();
             if (found.Count == 0) throw new JsonSerializationException("Unknown type in the drawing: " + name);
             if (found.Count > 1) throw new JsonSerializationException("Ambiguous type in the drawing (give its full name): " + name);
             return found[0];
         }
 
         internal static string TypeName(Type t) =>
-            StubAssembly.GetTypes().Count(x => x.Name == t.Name && !x.IsAbstract) > 1 ? t.FullName : t.Name;
+            ConcreteTypes.Count(x => x.Name == t.Name) > 1 ? t.FullName : t.Name;
+
+        /// <summary>The stand-in's classes that a drawing can name, looked up once.</summary>
+        private static readonly Type[] ConcreteTypes = StubAssembly.GetTypes().Where(t => !t.IsAbstract).ToArray();
 
         /// <summary>Keeps exactly the members marked [JsonProperty] of the stand-in's classes.</summary>
         private sealed class MarkedMembersResolver : DefaultContractResolver

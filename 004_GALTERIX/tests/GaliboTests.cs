@@ -163,6 +163,8 @@ namespace GALTERIX.Tests
             // (3000 V: 0.27 m on the inner side, 0.15 m on the outer), mirrored with the right-hand curve.
             double x(int button, int row) => double.Parse(shown[button].Item3[row][1], CultureInfo.InvariantCulture);
             Assert.Equal(new[] { 0.15, 0.27 }, new[] { 1, 3 }.Select(i => Math.Round(x(7, i) - x(6, i), 3)));
+            // The browser runs on its own: wait (up to 10 s) for it to write the address.
+            for (var i = 0; i < 100 && !(File.Exists(opened) && File.ReadAllText(opened).EndsWith("\n")); i++) Thread.Sleep(100);
             Assert.Equal(URLS.ACAD_HELP_URL, File.ReadAllText(opened).Trim());
             File.Delete(opened);
             Assert.Empty(Saved(db, "Assembly"));

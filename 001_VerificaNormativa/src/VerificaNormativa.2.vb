@@ -976,7 +976,7 @@ Partial Public Class VerificaNormativa
                                         End If
                                     End If
 
-                                Case AlignmentEntityType.SpiralSpiral
+                                Case AlignmentEntityType.SpiralCurveSpiralSpiralCurveSpiral
                                     'verifica la strutturazione del alignment SSC
                                     Dim SSC_curve As AlignmentSCSSCS = entity
                                     Dim nodoerror As TreeNode
@@ -1278,7 +1278,7 @@ Partial Public Class VerificaNormativa
                                         Not_A_Clothoid(i, "." & Counter_clotoide, SSC_curve.Spiral4, myPalette.TreeView1.Nodes, file)
                                     End If
 
-                                Case AlignmentEntityType.SpiralLineSpiral, AlignmentEntityType.SpiralSpiralCurve
+                                Case AlignmentEntityType.SpiralLineSpiral, AlignmentEntityType.SpiralSpiralCurve, AlignmentEntityType.SpiralSpiral
                                     Dim selected_sss As AlignmentSTS = Nothing
                                     Dim selected_sssDA As AlignmentSCS = Nothing
                                     Dim prima_spirale As AlignmentSubEntitySpiral

@@ -203,6 +203,24 @@ Public Class VerificaNormativaTests
             Autodesk.Aec.ProductInformation.VersionIdAsDouble = version
         End Try
     End Sub
+
+    ''' <summary>A spiral-spiral group (alignment 0) and a spiral-curve-spiral-spiral-curve-spiral group (1): each spiral is checked.</summary>
+    <Theory>
+    <InlineData(0, "2.1|2.2")>
+    <InlineData(1, "2.1|2.3|2.4|2.6")>
+    Public Sub ChecksEverySpiralOfAGroupOfSpirals(alignment As Integer, spirals As String)
+        Open("001_GruposDeEspirales.json")
+        ChooseAlignment(alignment)
+        ChooseRoadType(0)
+
+        Command()
+
+        Assert.Empty(Shown)
+        Dim text = Report()
+        For Each spiral In spirals.Split("|"c)
+            Assert.Contains("> Criterio de visibilidad verificado: A = ", ElementOf(text, spiral))
+        Next
+    End Sub
 End Class
 
 ''' <summary>The report of the example's main alignment, made once for the rules below.</summary>

@@ -77,6 +77,9 @@ Public Class frmAlineaciones
     Private Sub btnBuscar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBuscar.Click
         If oAlig Is Nothing Then Exit Sub
 
+        dgvDatos.Rows.Clear()
+        dgvDatos.Columns.Clear()
+
         Dim olstLines As List(Of String()) = Align_DameDatos(oAlig)
 
         pbDatos.Value = 0

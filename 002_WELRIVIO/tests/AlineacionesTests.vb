@@ -19,6 +19,8 @@ Public Class AlineacionesTests
         Assert.Equal({"2.1", "2", "Spiral", "40.000m", "", "0+100.00m", "0+140.00m", "", "InCurve", "'Infinity", "200.000m", "39.960m", "1.332m", "13.346m", "26.681m", "Clothoid"}, filas(2))
         Assert.Equal({"2.2", "2", "Arc", "60.000m", "", "0+140.00m", "0+200.00m", "200.000m"}, filas(3).Take(8))
         Assert.Equal({"3", "3", "Line", "80.000m", "61.352g"}, filas(5).Take(5))
+        Control(Of Button)(f, "btnBuscar").PerformClick()
+        Assert.Equal(filas, Rejilla(Control(Of DataGridView)(f, "dgvDatos")))
 
         Informe(f)
         Dim libro As String = Path.Combine(Carpeta, "002_WELRIVIO.Alineaciones.xlsx")

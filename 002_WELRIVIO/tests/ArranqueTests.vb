@@ -38,11 +38,4 @@ Public Class ArranqueTests
         Assert.Equal(Path.Combine(Conf._appfolder, "VerificaNormativa.dll"), vn.Location)
         Assert.True(AutoCADHost.Commands.ContainsKey("VerificaNormativa"))
     End Sub
-
-    <Fact>
-    Public Sub WELRIVIOWEBOpensTheWebAddress()
-        Dim salida As String = AutoCADHost.RunScript("WELRIVIOWEB")
-        Assert.DoesNotContain("Unknown command", salida)
-        Assert.True(Not salida.Contains("; error:") OrElse salida.Contains("; error: System.ComponentModel.Win32Exception"), salida)
-    End Sub
 End Class

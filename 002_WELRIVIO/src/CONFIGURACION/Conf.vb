@@ -17,22 +17,10 @@ Namespace Global.CONFIGURACION
         Public Shared _Log As Boolean = False
 
         ''' <summary>
-        ''' The key and the three last arguments are the caller's options, kept as given.
-        ''' </summary>
-        Public ReadOnly Property Clave As String
-        Public ReadOnly Property Opcion1 As Boolean
-        Public ReadOnly Property Opcion2 As Boolean
-        Public ReadOnly Property Valor As Integer
-
-        ''' <summary>
         ''' Everything is found beside the assembly: the templates in Plantillas, the library in Biblioteca, the log
         ''' as &lt;assembly name&gt;.log.
         ''' </summary>
         Public Sub New(clave As String, ensamblado As Assembly, opcion1 As Boolean, opcion2 As Boolean, valor As Integer)
-            Me.Clave = clave
-            Me.Opcion1 = opcion1
-            Me.Opcion2 = opcion2
-            Me.Valor = valor
             Dim nombre As AssemblyName = ensamblado.GetName()
             _appfolder = Path.GetDirectoryName(ensamblado.Location)
             _appversion = nombre.Version.ToString

@@ -364,7 +364,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
 
                 switch(result.Status)
                 {
-                    case PromptStatus.Other:
+                    case PromptStatus.Keyword:
                         {
                             if(double.TryParse(result.StringResult, out double offsetOrStation))
                             {

@@ -109,6 +109,27 @@ namespace CIVIL_FFCC_FENROVEL.Tests
         }
 
         [Fact]
+        public void InformePksPlantaStartsAtTheAlignmentsFirstStation()
+        {
+            Open(Cases);
+            List<string[]> layout = null;
+            Exception error = null;
+            Dialogs.Answer<frmReportsbyPk>(f =>
+            {
+                Find<CheckBox>(f, "chkPeralte").Checked = true;
+                layout = NextReport();
+                try { Find<Button>(f, "btnLayout").PerformClick(); }
+                catch (Exception e) { error = e; }
+                Find<Button>(f, "btnCancel").PerformClick();
+            });
+
+            AutoCADHost.RunScript("INFORME_PKS", "320");
+
+            Assert.Null(error);
+            Assert.Equal(new[] { "1,000.000", "CIRC", "0.0000", "200.0000", "400.000", "90.000", "100.00", "", "" }, layout[0]);
+        }
+
+        [Fact]
         public void InformePerfilListsTangentsAndVerticalCurves()
         {
             Open(Example);

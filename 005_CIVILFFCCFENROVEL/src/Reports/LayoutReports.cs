@@ -223,7 +223,7 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                 foreach (Station station in listStation)
                 {
                     double subs = station.RawStation;
-                    double correctedSubs = (subs != 0) ? subs - 0.001 : subs;
+                    double correctedSubs = (subs != alignment.StartingStation) ? subs - 0.001 : subs;
                     double radio = alignment.GetInstantaneousRadius(correctedSubs);
                     data.Add(new string[]
                     {

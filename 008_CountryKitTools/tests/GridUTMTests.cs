@@ -71,19 +71,30 @@ namespace CountryKitTools.Tests
             Assert.Equal(5, Drawn<Line>(Db.ModelSpaceId).Length);
         }
 
-        // The viewport shows model (900,1900)-(1500,2300) in paper (30,20)-(270,180): scale 0.4.
+        // The example's viewport shows model (900,1900)-(1500,2300) in paper (30,20)-(270,180): scale 0.4. The other
+        // shows (4625,2710)-(5425,3310) in paper (20,20)-(180,140): the start offered, (4600,2700), lies below the view.
         [Theory]
-        [InlineData(new[] { "", "", "", "" }, 11, 7, "X= 900.00 (30,28) 1.57", "Y= 2,280.00 (30,172) 0")]
-        [InlineData(new[] { "100", "1000", "2000", "2" }, 6, 4, "X= 1,000.00 (70,60) 1.57", "Y= 2,300.00 (70,180) 0")]
-        public void GridInPaperSpaceMarksTheModelCoordinatesShownInTheViewport(string[] answers, int columns, int rows, string firstX, string lastY)
+        [InlineData("008_CountryKitTools_layout.json", new[] { "", "", "", "" }, 11, 7, "X= 900.00 (30,28) 1.57", "Y= 2,280.00 (30,172) 0")]
+        [InlineData("008_CountryKitTools_layout.json", new[] { "100", "1000", "2000", "2" }, 6, 4, "X= 1,000.00 (70,60) 1.57", "Y= 2,300.00 (70,180) 0")]
+        [InlineData("008_ViewportBajoLaReticula.json", new[] { "100", "", "", "" }, 8, 6, "X= 4,700.00 (35,38) 1.57", "Y= 3,300.00 (35,138) 0")]
+        public void GridInPaperSpaceMarksTheModelCoordinatesShownInTheViewport(string drawing, string[] answers, int columns, int rows, string firstX, string lastY)
         {
-            AutoCADHost.Open(Path.Combine(Dir, "008_CountryKitTools_layout.json"));
+            AutoCADHost.Open(Path.Combine(Dir, drawing));
 
             var output = AutoCADHost.RunScript(new[] { "GRIDUTM", "51" }.Concat(answers).ToArray());
 
-            Assert.Contains("(X):900.000\t1,500.000", output);
-            Assert.Contains("(Y):1,900.000\t2,300.000", output);
-            Assert.Contains("<60>", output);
+            if (drawing == "008_CountryKitTools_layout.json")
+            {
+                Assert.Contains("(X):900.000\t1,500.000", output);
+                Assert.Contains("(Y):1,900.000\t2,300.000", output);
+                Assert.Contains("<60>", output);
+            }
+            var inside = Db.Objects.OfType<Viewport>().Single().GeometricExtents;
+            Assert.All(Drawn<Line>(Db.PaperSpaceId), l =>
+            {
+                Assert.InRange((l.StartPoint.X + l.EndPoint.X) / 2, inside.MinPoint.X, inside.MaxPoint.X);
+                Assert.InRange((l.StartPoint.Y + l.EndPoint.Y) / 2, inside.MinPoint.Y, inside.MaxPoint.Y);
+            });
             var labels = Labels(Db.PaperSpaceId);
             Assert.Equal(columns + rows, labels.Length);
             Assert.Equal(firstX, labels[1]);

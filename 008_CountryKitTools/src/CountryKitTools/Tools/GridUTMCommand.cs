@@ -43,6 +43,9 @@ namespace CountryKitTools.Tools
                             {
                                 if (pck2.DoubleNumber(out markSize, Resources.Notices.MarkSize, gridSpace * .05 * viewportToPaperScale))
                                 {
+                                    //La reticula empieza en el primer nodo dentro del viewport
+                                    X += Math.Max(0, Math.Ceiling((lmin.X - X) / gridSpace - 1e-9)) * gridSpace;
+                                    Y += Math.Max(0, Math.Ceiling((lmin.Y - Y) / gridSpace - 1e-9)) * gridSpace;
                                     GEO.Point3d start = new GEO.Point3d(min.X + (X - lmin.X) * viewportToPaperScale, min.Y + (Y - lmin.Y) * viewportToPaperScale, 0);
                                     GridUTM grid = new GridUTM(start, max, gridSpace * viewportToPaperScale, true);
                                     grid.DrawAsPlus(X, Y, gridSpace, markSize);

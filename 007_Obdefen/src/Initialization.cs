@@ -9,6 +9,7 @@ using AcadApp = Autodesk.AutoCAD.ApplicationServices.Core.Application;
 using Autodesk.Civil.ApplicationServices;
 using Autodesk.Civil.DatabaseServices;
 using System.IO;
+using System.Globalization;
 
 namespace Obdefen
 {
@@ -35,6 +36,7 @@ namespace Obdefen
                 List<string> csvLines = new List<string>();
 
                 csvLines.Add("Layer, Tipo, Material, Volumen, Area, Handle--");
+                Func<string, string> field = s => s.IndexOfAny(new[] { ',', '"' }) < 0 ? s : "\"" + s.Replace("\"", "\"\"") + "\"";
 
                 foreach (ObjectId btrId in bt)
                 {
@@ -68,7 +70,7 @@ namespace Obdefen
                             Volume = solido.MassProperties.Volume;
                             Volume = Math.Round(Volume , round);
 
-                            string csvLine = Layer + comma + tipe + comma + material + comma + Volume.ToString() + comma + Area.ToString() + comma + queue;
+                            string csvLine = field(Layer) + comma + tipe + comma + field(material) + comma + Volume.ToString(CultureInfo.InvariantCulture) + comma + Area.ToString(CultureInfo.InvariantCulture) + comma + queue;
 
                             csvLines.Add(csvLine);
 

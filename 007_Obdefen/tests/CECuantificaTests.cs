@@ -1,5 +1,7 @@
 using System;
+using System.Globalization;
 using System.IO;
+using System.Threading;
 using Obdefen;
 using StandIn.Host;
 using Xunit;
@@ -28,10 +30,22 @@ namespace Obdefen.Tests
             Directory.Delete(_dir, true);
         }
 
-        [Fact]
-        public void WritesOneLinePerSolidOfEveryBlock()
+        [Theory]
+        [InlineData("")]
+        [InlineData("es-ES")]
+        public void WritesOneLinePerSolidOfEveryBlock(string culture)
         {
-            var output = AutoCADHost.RunScript("CECuantifica");
+            var previous = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo(culture);
+            string output;
+            try
+            {
+                output = AutoCADHost.RunScript("CECuantifica");
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = previous;
+            }
 
             Assert.Contains("Se ha creado el archivoo c:/Obdefen/Volumenes_Solidos.csv", output);
             var lines = File.ReadAllLines(Path.Combine(_dir, "c:", "Obdefen", "Volumenes_Solidos.csv"));

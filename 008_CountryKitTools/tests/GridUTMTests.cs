@@ -114,6 +114,16 @@ namespace CountryKitTools.Tests
             Assert.Equal(new Point3d(maxX, maxY, 0), grid.Max);
         }
 
+        [Theory]
+        [InlineData(5.5, "005.50")]
+        [InlineData(1234.5, "1,234.50")]
+        public void FormatNumberReadsTheSameUnderACommaDecimalCulture(double num, string expected)
+        {
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("es-ES");
+
+            Assert.Equal(expected, num.FormatNumber(2));
+        }
+
         [Fact]
         public void PickingSomethingOtherThanAViewportIsRejected()
         {

@@ -3,6 +3,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 
 using System;
+using System.Globalization;
 using System.Linq;
 
 namespace CountryKitTools.Utils
@@ -31,14 +32,14 @@ namespace CountryKitTools.Utils
         /// <param name="num">Número a formatear</param>
         public static string FormatNumber(this double num, int numOfDecimals)
         {
-            string newNumber = string.Format("{0:0.00}", num);
+            string newNumber = string.Format(CultureInfo.InvariantCulture, "{0:0.00}", num);
             if (double.IsNaN(num)) return string.Empty;
             try
             {
                 string sNum_numOfD = "{0:N" + (numOfDecimals < 0 ? "2" : numOfDecimals.ToString()) + "}";
                 string sNum1 = "{0:D3}";
                 string sNum2 = "{1:D" + (numOfDecimals < 0 ? "2" : numOfDecimals.ToString()) + "}";
-                newNumber = string.Format(sNum_numOfD, Math.Round(num, numOfDecimals));
+                newNumber = string.Format(CultureInfo.InvariantCulture, sNum_numOfD, Math.Round(num, numOfDecimals < 0 ? 2 : numOfDecimals));
                 string num1;
                 string num2;
                 string sNumF;

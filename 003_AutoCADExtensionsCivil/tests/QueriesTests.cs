@@ -120,6 +120,23 @@ namespace AutoCADExtensionsCivil.Tests
             Assert.Equal(expected, string.Join("; ", pis.Select(pi => $"{pi.PIStation:F3} ({pi.PIPoint.X:F3},{pi.PIPoint.Y:F3})")));
         }
 
+        /// <summary>A point near the end of a clockwise arc of 300° that starts heading 120°, whose angle about the centre lies more than a turn below the start's: its station, on a whole arc and on a group's piece.</summary>
+        [Theory]
+        [InlineData(@"{""type"": ""AlignmentArc"", ""Length"": 261.79938779914943, ""Radius"": 50, ""Clockwise"": true}", 2.0943951023931953, 250)]
+        [InlineData(@"{""type"": ""AlignmentSCS"", ""SubEntities"": [{""type"": ""AlignmentSubEntitySpiral"", ""Length"": 20, ""RadiusOut"": 50, ""Clockwise"": true}, "
+            + @"{""type"": ""AlignmentSubEntityArc"", ""Length"": 261.79938779914943, ""Radius"": 50, ""Clockwise"": true}, {""type"": ""AlignmentSubEntitySpiral"", ""Length"": 20, ""RadiusIn"": 50, ""Clockwise"": true}]}", 2.2943951023931953, 270)]
+        public void StationOfAPointOnAClockwiseArc(string entity, double startDirection, double station)
+        {
+            var drawing = Path.Combine(Path.GetTempPath(), "003_arc.json");
+            File.WriteAllText(drawing, $@"[{{""type"": ""Alignment"", ""handle"": ""45"", ""StartPoint"": [0, 0], ""StartDirection"": {startDirection:R}, ""Entities"": [{entity}]}}]");
+            var db = AutoCADHost.Open(drawing).Database;
+            var alignment = TransactionHelper.Wrap(ta => ((ObjectId<Alignment>)db.GetObjectId(false, new Handle(0x45), 0)).GetObject(ta), false, false);
+            var point = alignment.PointLocation(station, 0);
+            var first = TransactionHelper.Wrap(ta => alignment.Entities.Single(), false, false);
+
+            Assert.Equal(station, first is AlignmentArc arc ? arc.GetStationFor(point) : ((AlignmentSCS)first).Arc.GetStationFor(point), 6);
+        }
+
         [Fact]
         public void SubEntitiesOfAGroup()
         {

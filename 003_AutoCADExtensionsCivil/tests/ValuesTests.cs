@@ -52,5 +52,25 @@ namespace AutoCADExtensionsCivil.Tests
             if (kind == "Station")
                 Assert.Equal(expected, Station.Parse(expected).ToString());
         }
+
+        /// <summary>Negatives in the number format ("N") that the settings give: a minus sign, in brackets where the sign setting asks for them.</summary>
+        [Theory]
+        [InlineData("Distance", "kSignNoChange", "-1.5")]
+        [InlineData("Distance", "kSignInversedWithBrackets", "(1.5)")]
+        [InlineData("Grade", "kSignInversedWithBrackets", "(150.0)")]
+        [InlineData("Station", "kSignInversedWithBrackets", "(1.5)")]
+        public void NegativesFollowTheSignSetting(string kind, string sign, string expected)
+        {
+            var drawing = Path.Combine(Path.GetTempPath(), "003_settings.json");
+            File.WriteAllText(drawing, $@"[{{""type"": ""SettingsAmbient"", ""{kind}"": {{""Precision"": 1, ""Sign"": ""{sign}""}}}}]");
+            AutoCADHost.Open(drawing);
+
+            switch (kind)
+            {
+                case "Distance": Assert.Equal(expected, ((Distance)(-1.5)).ToString("N1", false)); break;
+                case "Grade": Assert.Equal(expected, ((Grade)(-1.5)).ToString("N1", false)); break;
+                default: Assert.Equal(expected, ((Station)(-1.5)).ToString("N1")); break;
+            }
+        }
     }
 }

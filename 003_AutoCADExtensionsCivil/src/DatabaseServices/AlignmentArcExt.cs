@@ -51,7 +51,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
             if (angle < Math.Min(arc.GetStartAngle(), arc.GetEndAngle()))
                 newAngle = angle + Math.PI * 2.0;
             else if (angle > Math.Max(arc.GetStartAngle(), arc.GetEndAngle()))
-                newAngle = angle - Math.PI * 2.0;
+                newAngle = angle - Math.PI * 2.0 * Math.Ceiling((angle - Math.Max(arc.GetStartAngle(), arc.GetEndAngle())) / (Math.PI * 2.0));
             else
                 newAngle = angle;
 

@@ -62,7 +62,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                         }
                     }
                 }
-                alignmentIdCollection = alignmentIdCollection.OrderBy((ObjectId<Alignment> alignmentId) =>
+                alignmentIdCollection = alignmentIdCollection.Distinct().OrderBy((ObjectId<Alignment> alignmentId) =>
                 {
                     using(var readableAlignment = (Alignment)alignmentId.GetObject(ta, OpenMode.ForRead))
                     {

@@ -94,7 +94,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                 result = Parse(s, style, provider);
                 return true;
             }
-            catch (FormatException )
+            catch (Exception e) when (e is FormatException || e is ArgumentNullException || e is OverflowException)
             {
                 result = 0.0;
                 return false;

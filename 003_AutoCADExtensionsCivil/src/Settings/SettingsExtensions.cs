@@ -143,10 +143,10 @@ namespace AutoCAD.Extensions.Civil.Settings
         {
             switch (signType)
             {
-                case SignType.kSignNoChange:
-                    return 0;
-                case SignType.kSignInversed:
                 case SignType.kSignInversedWithBrackets:
+                    return 0;
+                case SignType.kSignNoChange:
+                case SignType.kSignInversed:
                     return 1;
                 default:
                     return 1;

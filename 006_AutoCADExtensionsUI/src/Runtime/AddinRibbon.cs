@@ -35,6 +35,8 @@ namespace AutoCAD.Extensions.UI.Runtime
             if (!tab.Panels.Contains(panel)) tab.Panels.Add(panel);
         }
 
+        private void AddinTabActivated(object sender, EventArgs e) => AddPanel((RibbonTab)sender, AddinPanel);
+
         private RibbonPanel CreateAddinPanel()
         {
             var panelSource = new RibbonPanelSource
@@ -97,7 +99,7 @@ namespace AutoCAD.Extensions.UI.Runtime
             foreach (var tab in addedTabs)
             {
                 if (tab.IsActive) AddPanel(tab, AddinPanel);
-                else tab.Activated += (s, e) => AddPanel(tab, AddinPanel);
+                else tab.Activated += AddinTabActivated;
             }
 
             AddinTabs = addedTabs;
@@ -227,6 +229,7 @@ namespace AutoCAD.Extensions.UI.Runtime
         {
             foreach (var tab in AddinTabs)
             {
+                tab.Activated -= AddinTabActivated;
                 tab.Panels.Remove(AddinPanel);
             }
         }

@@ -82,6 +82,7 @@ namespace AutoCAD.Extensions.UI.Runtime
                         _bundleDirectory = _bundleDirectory.Parent;
                         if (_bundleDirectory == null) break;
                     }
+                    if (_bundleDirectory == null) _bundleDirectory = AddinDllPath.Directory;
                 }
                 return _bundleDirectory;
             }

@@ -70,7 +70,8 @@ namespace AutoCAD.Extensions.UI.Runtime
         private ImageSource GetXamlImage(string imageUri, Size size)
         {
             var xamlStream = Application.GetResourceStream(new Uri(imageUri));
-            return XamlReader.Load(xamlStream.Stream).XamlToDrawing(size);
+            using (xamlStream.Stream)
+                return XamlReader.Load(xamlStream.Stream).XamlToDrawing(size);
         }
 
         private ImageSource GetImage(string imageUri, bool dark, Size size, ILogger logger)

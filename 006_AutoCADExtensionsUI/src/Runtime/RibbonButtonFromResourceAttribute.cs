@@ -41,12 +41,12 @@ namespace AutoCAD.Extensions.UI.Runtime
 
         public string SmallImageKey { get; set; }
         public override ImageSource GetSmallImage(ILogger logger)
-            => getImageSource(SmallImageKey, new Size(32, 32));
+            => getImageSource(SmallImageKey, new Size(16, 16));
 
         public override ImageSource GetSmallImageDark(ILogger logger)
         {
             if (!string.IsNullOrEmpty(SmallImageKey))
-                return getImageSource(SmallImageKey + DarkSuffix, new Size(32, 32));
+                return getImageSource(SmallImageKey + DarkSuffix, new Size(16, 16));
             return null;
         }
 

@@ -70,7 +70,12 @@ namespace CIVIL_FFCC_FENROVEL
             {
                 if (VerifyAlignment.IsRail(alignmentId))
                 {
-                    new frmReportsbyPk(alignmentId).ShowDialog();
+                    // Los perfiles elegidos en el diálogo (SelectProfile.Get) se leen hasta que se cierra: esta transacción los mantiene abiertos
+                    using (Transaction tr = alignmentId.Database.TransactionManager.StartTransaction())
+                    {
+                        new frmReportsbyPk(alignmentId).ShowDialog();
+                        tr.Commit();
+                    }
                 }
                 else
                 {

@@ -139,9 +139,9 @@ namespace CIVIL_FFCC_FENROVEL.Tests
             AutoCADHost.RunScript("INFORME_PERFIL", "100");
 
             Assert.Equal(3, rows.Count);
-            Assert.Equal(new[] { "300.000", "0.020" }, rows[0].Skip(2).Take(2));
+            Assert.Equal(new[] { "RAMP", "300.000", "0.020" }, rows[0].Skip(1).Take(3));
             Assert.Equal(new[] { "2", "ACUER", "200", "", "6,666.667", "66.667", "400.000", "108.000", "300.000", "106.000", "500.000", "107.000" }, rows[1]);
-            Assert.Equal(new[] { "440.000", "-0.010" }, rows[2].Skip(2).Take(2));
+            Assert.Equal(new[] { "PEND", "440.000", "-0.010" }, rows[2].Skip(1).Take(3));
         }
 
         [Theory]
@@ -192,6 +192,7 @@ namespace CIVIL_FFCC_FENROVEL.Tests
         [InlineData(Example, 0x100, 0, 2, 200, 100, 50, 50, "3;CURV;Peralte en curva es mayor que el peralte máximo (teorico);Peralte;100;83.3|7;CURV;Radio menor que el rádio mínimo;Radio;800;3630.8")]
         [InlineData(Example, 0x100, 0, 0, 100, -1, 100, 0, "")]
         [InlineData(Cases, 0x300, 0, 0, 100, -1, 100, 0, "2;CURV;No se ha definido el peralte;Peralte;-1;0|4;CURV;No se ha definido el peralte;Peralte;-1;0|6;CURV;No se ha definido el peralte;Peralte;-1;0")]
+        [InlineData(Cases, 0x330, 0, 0, 200, -1, 100, 0, "3;CURV;Radio menor que el radio mínimo;Radio;300;2360")]
         public void NapCheckGivesARowForEveryRuleACurveBreaks(string drawing, long handle, int ancho, int escenario, double vmax, double vmin, double i, double e, string expected)
         {
             var db = Open(drawing);

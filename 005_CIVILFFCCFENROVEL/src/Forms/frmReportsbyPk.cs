@@ -136,6 +136,7 @@ namespace CIVIL_FFCC_FENROVEL.Forms
                 COLUMNS.LAYOUT_REPORT_BY_STATIONS,
                 report.Item2);
             frmReportView.ShowDialog();
+            frmReportView.Dispose();
         }
 
         private void btnProfile_Click(
@@ -155,6 +156,7 @@ namespace CIVIL_FFCC_FENROVEL.Forms
                     COLUMNS.PROFILE_REPORT_BY_STATIONS,
                     report.Item2);
                 frmReportView.ShowDialog();
+                frmReportView.Dispose();
             }
         }
 

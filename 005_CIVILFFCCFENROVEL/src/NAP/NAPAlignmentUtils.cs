@@ -137,6 +137,28 @@ namespace CIVIL_FFCC_FENROVEL.NAP
                             });
                             N++;
                             break;
+                        default:
+                            // Otros grupos (clotoide-curva, curva-clotoide, clotoide-recta...): cada subentidad
+                            for (int k = 0; k < entity.SubEntityCount; k++)
+                            {
+                                AlignmentSubEntity sub = entity[k];
+                                AlignmentSubEntityArc subArc = sub as AlignmentSubEntityArc;
+                                AlignmentSubEntitySpiral subSpiral = sub as AlignmentSubEntitySpiral;
+                                NAPEntities.Add(new NAPEntity()
+                                {
+                                    N = N,
+                                    Typename = subArc != null ? "CURV" : subSpiral != null ? "CLOT" : "RECT",
+                                    X = sub.StartPoint.X,
+                                    Y = sub.StartPoint.Y,
+                                    Length = sub.Length,
+                                    Radius = subArc != null ? subArc.Radius : -1.0,
+                                    A = subSpiral != null ? subSpiral.A : -1.0,
+                                    Azimuth = getAzimuth(sub.StartPoint.X, sub.StartPoint.Y),
+                                    Cant = subArc != null ? getCant(0.5 * sub.StartStation + 0.5 * sub.EndStation) : -1.0,
+                                });
+                                N++;
+                            }
+                            break;
                     }
                     if (i == endEntity)
                         break;

@@ -66,7 +66,7 @@ namespace CIVIL_FFCC_FENROVEL.NAP
                             double CantMax = GetCantMax(options.Ancho, options.Escenario);
                             if (napEntity.Cant > CantMax || napEntity.Cant>CantMaxTeo)
                             {
-                                output.Add(new string[] { count.ToString(), napEntity.N.ToString(), napEntity.Typename, "Peralte en curva es mayor que el peralte máximo (teorico)", "Peralte", napEntity.Cant.ToString(), CantMaxTeo.ToString() });
+                                output.Add(new string[] { count.ToString(), napEntity.N.ToString(), napEntity.Typename, "Peralte en curva es mayor que el peralte máximo (teorico)", "Peralte", napEntity.Cant.ToString(), Math.Min(CantMax, CantMaxTeo).ToString() });
                                 count++;
                                 break;
                             }

@@ -33,7 +33,7 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                             ProfileTangent tangente = entity as ProfileTangent;
                             data.Add(new string[]
                             {       ne.ToString(),
-                                    tangente.Grade<0 ? "RAMP" : "PEND",
+                                    tangente.Grade>0 ? "RAMP" : "PEND",
                                     string.Format("{0:#,0.000}",tangente.Length),
                                     string.Format("{0:#,0.000}",tangente.Grade),
                                     "",

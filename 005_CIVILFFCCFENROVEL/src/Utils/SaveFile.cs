@@ -25,6 +25,7 @@ namespace CIVIL_FFCC_FENROVEL.Utils
                     MessageBox.Show(ex.ToString(), "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
             }
+            dialog.Dispose();
         }
     }
 }

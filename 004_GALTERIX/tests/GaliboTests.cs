@@ -261,13 +261,16 @@ namespace GALTERIX.Tests
             Assert.Equal(0.4 * 0.10 * 1.54 / 1.5, shape.LeftCoordinates[3, 0] - shape.LeftCoordinates[7, 0], 9);
         }
 
-        [Fact]
-        public void TheEnvelopeWrapsTheWidestPointsFromTheBottomUp()
+        // The hull runs up to the top point, also where a point below it lies on the same vertical (x = 1.6).
+        [Theory]
+        [InlineData(0.6, new[] { 1.5, 0.38, 1.6, 3.1, 0.6, 4.5 })]
+        [InlineData(1.6, new[] { 1.5, 0.38, 1.6, 3.1, 1.6, 4.5 })]
+        public void TheEnvelopeWrapsTheWidestPointsFromTheBottomUp(double top, double[] expected)
         {
             var shape = new GaugeShape(3, 12);
             double[][] columns =
             {
-                new[] { 0.5, 4.4, 0.6, 4.5, 0.4, 4.3, 0.55, 4.45 },
+                new[] { 0.5, 4.4, top, 4.5, 0.4, 4.3, 0.55, 4.45 },
                 new[] { 1.5, 3.0, 1.6, 3.1, 1.4, 3.2, 1.55, 3.3 },
                 new[] { 1.4, 0.3, 1.45, 0.35, 1.5, 0.38, 1.3, 0.4 },
             };
@@ -276,7 +279,18 @@ namespace GALTERIX.Tests
 
             var hull = Envolvente.Get(Envolvente.Load(shape, true));
 
-            Assert.Equal(new[] { 1.5, 0.38, 1.6, 3.1, 0.6, 4.5 }, hull.SelectMany(p => new[] { p.X, p.Y }));
+            Assert.Equal(expected, hull.SelectMany(p => new[] { p.X, p.Y }));
+        }
+
+        // GEB16 (shape 1): S0 falls from 0.4 at h = 3.32 to 0.3 at h = 4.11 as (6.48 - h) / 7.9, K rises from 0 to 1 as
+        // (h - 3.32) / 0.79; between 3.7 and 4.11 both are still on their ramps.
+        [Fact]
+        public void TheGeb16RampsRunUpTo411()
+        {
+            var parameters = new IbericParameters();
+
+            Assert.Equal(2.58 / 7.9, parameters.Get_S0(1, 3.9), 9);
+            Assert.Equal(0.58 / 0.79, parameters.Get_K(1, 3.9), 9);
         }
 
         [Theory]

@@ -9,7 +9,7 @@ public static class GraphUtils
 {
     public static void Axes(Graphics canvas)
     {
-        var axesPen = new Pen(Color.Black, 1.0f);
+        using var axesPen = new Pen(Color.Black, 1.0f);
 
         canvas.DrawLine(axesPen, 176, 20, 176, 330);
         canvas.DrawLine(axesPen, 20, 330, 330, 330);
@@ -22,7 +22,7 @@ public static class GraphUtils
         var X2 = 176f + 310f * x2 / 5.5f;
         var Y2 = 330f - 310f * y2 / 5.5f;
 
-        var p1 = new Pen(color, 2.0f);
+        using var p1 = new Pen(color, 2.0f);
         canvas.DrawLine(p1, X1, Y1, X2, Y2);
     }
 

@@ -55,7 +55,7 @@ namespace GALTERIX.Gauge.Common
             T.Add(P);
             gPoint L = S[S.Count - 1];
 
-            while (Math.Abs(P.X - L.X) > 1E-9 && Math.Abs(P.Y - L.Y) > 1E-9)
+            while (Math.Abs(P.Y - L.Y) > 1E-9)
             {
                 double maxSlope = double.NegativeInfinity;
                 int nextIndex = 0;

@@ -36,8 +36,8 @@ public class IbericParameters : IParameters
                      0.3 * Hv(h, 3.7);
                 break;
             case 1:
-                S0 = 0.4 * (1 - Hv(h, 3.32)) + (6.48 - h) * (Hv(h, 3.32) - Hv(h, 3.7)) / 7.9 +
-                     0.3 * Hv(h, 3.7);
+                S0 = 0.4 * (1 - Hv(h, 3.32)) + (6.48 - h) * (Hv(h, 3.32) - Hv(h, 4.11)) / 7.9 +
+                     0.3 * Hv(h, 4.11);
                 break;
             case 2:
                 S0 = 0.4;
@@ -61,8 +61,8 @@ public class IbericParameters : IParameters
                 K = 0 * (1 - Hv(h, 3.32)) + (h - 3.32) * (Hv(h, 3.32) - Hv(h, 3.7)) / 0.38 + 1.0 * Hv(h, 3.7);
                 break;
             case 1:
-                K = 0 * (1 - Hv(h, 3.32)) + (h - 3.32) * (Hv(h, 3.32) - Hv(h, 3.7)) / 0.79 +
-                    1.000 * Hv(h, 3.7);
+                K = 0 * (1 - Hv(h, 3.32)) + (h - 3.32) * (Hv(h, 3.32) - Hv(h, 4.11)) / 0.79 +
+                    1.000 * Hv(h, 4.11);
                 break;
             case 2:
                 K = 0.0;

@@ -144,7 +144,9 @@ Public Class FormMostraRisultatiAnalisi
         ' explanation.
         If Not Stream Is Nothing Then
             RichTextBox1.LoadFile(Stream, RichTextBoxStreamType.RichText)
-            RichTextBox1.Text = nodo.Text & vbCrLf & "---" & vbCrLf & vbCrLf & RichTextBox1.Text
+            ' The node's text goes in front of the explanation, which keeps its formatting.
+            RichTextBox1.Select(0, 0)
+            RichTextBox1.SelectedText = nodo.Text & vbCrLf & "---" & vbCrLf & vbCrLf
         Else
             RichTextBox1.Text = " "
         End If

@@ -61,7 +61,8 @@ Public Class FormTipodiStrada
         TB_Vmax.Text = Convert.ToString(speed_radius(Vmax, 0))
         TB_Vmin.Text = Convert.ToString(speed_radius(Vmin, 0))
         TB_speed.Text = TB_Vmin.Text
-        If Default_Road_Type <> "" Then ComboTipoStrada.SelectedIndex = _
+        ' A stored type that no longer names a class leaves the first class selected.
+        If Default_Road_Type <> "" AndAlso ComboTipoStrada.FindString(Default_Road_Type) >= 0 Then ComboTipoStrada.SelectedIndex = _
             ComboTipoStrada.FindString(Default_Road_Type)
         ' Applied after the type, because selecting a type resets the speed to that type's
         ' maximum.

@@ -290,6 +290,8 @@ Partial Public Class VerificaNormativa
 
                     'controlla se e' un profilo con velocita' parametrica
                     m_ProfiloVel = form_selez_stradale.selVel
+                    ' The pick's own transaction has ended: the profile is read in this one.
+                    If m_ProfiloVel IsNot Nothing Then m_ProfiloVel = acTrans.GetObject(m_ProfiloVel.Id, OpenMode.ForRead)
                     ' Non-numeric text in the distance field also throws and ends at ERROR [998].
                     m_DistAsseCiglio = CDbl(form_selez_stradale.txtDistAsseCiglio.Text)
 
@@ -1148,8 +1150,9 @@ Partial Public Class VerificaNormativa
                                         'Cambio icona al nodo padre del errore
                                         myNodonodo.Parent.SelectedImageKey = "WARNING"
                                         myNodonodo.Parent.ImageKey = "WARNING"
-                                        myNodonodo.Parent.Parent.SelectedImageKey = "WARNING"
-                                        myNodonodo.Parent.Parent.ImageKey = "WARNING"
+                                        ' The flexure node is a top node: it and its verification
+                                        ' node are the two levels marked.
+                                        myNodonodo.SelectedImageKey = "WARNING"
                                     End If
                                     Counter_clotoide += 1
                                     'processo la terza spirale

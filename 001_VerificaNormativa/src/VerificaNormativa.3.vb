@@ -52,9 +52,10 @@ Partial Public Class VerificaNormativa
             Next
         Else
             Dim k As Integer
-            ' CInt rounds to the nearest whole number, half to even, so 10.6 to 20.4 samples
-            ' stations 11 to 20 once each.
-            For k = CInt(startStation) To CInt(endStation)
+            ' CInt rounds the start to the nearest whole number, half to even, and Int takes the
+            ' end down, so no station past the end is sampled: 10.6 to 20.6 samples stations 11
+            ' to 20 once each.
+            For k = CInt(startStation) To Int(endStation)
                 If m_ProfiloVel.ElevationAt(k) > velMax Then
                     velMax = m_ProfiloVel.ElevationAt(k)
                 End If
@@ -515,10 +516,11 @@ Partial Public Class VerificaNormativa
 
                     Dim prec As AlignmentEntity = m_Alignment.Entities.GetEntityByOrder(i - 1)
                     Dim succ As AlignmentEntity = m_Alignment.Entities.GetEntityByOrder(i + 1)
-                    ' A neighbour counts as a spiral if it is a whole spiral entity or its last
-                    ' sub-entity is a spiral. And binds tighter than Or, so the sub-entity test
-                    ' applies only to the second half of each group.
-                    If (prec.EntityType = AlignmentEntityType.Spiral Or prec.SubEntityCount > 1 And prec(prec.SubEntityCount - 1).SubEntityType = AlignmentSubEntityType.Spiral) And (succ.EntityType = AlignmentEntityType.Spiral Or succ.SubEntityCount > 1 And succ(succ.SubEntityCount - 1).SubEntityType = AlignmentSubEntityType.Spiral) Then
+                    ' A neighbour counts as a spiral if it is a whole spiral entity or its
+                    ' sub-entity next to the straight (the last one before it, the first one after
+                    ' it) is a spiral. And binds tighter than Or, so the sub-entity test applies
+                    ' only to the second half of each group.
+                    If (prec.EntityType = AlignmentEntityType.Spiral Or prec.SubEntityCount > 1 And prec(prec.SubEntityCount - 1).SubEntityType = AlignmentSubEntityType.Spiral) And (succ.EntityType = AlignmentEntityType.Spiral Or succ.SubEntityCount > 1 And succ(0).SubEntityType = AlignmentSubEntityType.Spiral) Then
 
                         Dim precA As Double
                         Dim succA As Double
@@ -540,7 +542,7 @@ Partial Public Class VerificaNormativa
                             succA = succSpiral.A
                             succd = succSpiral.Direction
                         Else
-                            Dim succSpiral As AlignmentSubEntitySpiral = succ(succ.SubEntityCount - 1)
+                            Dim succSpiral As AlignmentSubEntitySpiral = succ(0)
                             succA = succSpiral.A
                             succd = succSpiral.Direction
                         End If

@@ -167,9 +167,9 @@ Partial Public Class VerificaNormativa
             Case AlignmentEntityType.SpiralLineSpiral, AlignmentEntityType.SpiralLine
                 'verificare che spiralin NON sia undefined
                 Try
-                    ' The cast and the SpiralIn read only probe the entity. If either fails, the
-                    ' entity is logged and treated as unsupported.
-                    Dim mysc As Autodesk.Civil.DatabaseServices.AlignmentSTS = Entity
+                    ' The SpiralIn read only probes the entity, held as an AlignmentSTS or as an
+                    ' AlignmentSCS. If it fails, the entity is logged and treated as unsupported.
+                    Dim mysc As Object = Entity
                     Dim SpiralIn As Autodesk.Civil.DatabaseServices.AlignmentSubEntitySpiral = mysc.SpiralIn
                     Return 1
                 Catch ex As System.Exception

@@ -254,6 +254,8 @@ Partial Public Class VerificaNormativa
 
                 ' apro il tracciato corrente
                 m_Alignment = currentTransaction.GetObject(m_Alignment.Id, OpenMode.ForRead)
+                ' The speed diagram was picked in a transaction that has ended: it is read in this one.
+                If m_ProfiloVel IsNot Nothing Then m_ProfiloVel = currentTransaction.GetObject(m_ProfiloVel.Id, OpenMode.ForRead)
 
                 ' faccio l'intestazione del file
                 myWriter.WriteLine()

@@ -22,7 +22,7 @@ Partial Public Class VerificaNormativa
 
     ''' <summary>
     ''' Prompts for one Civil 3D profile and returns it, or Nothing when the pick is cancelled or
-    ''' fails.
+    ''' fails. It is read in a transaction that ends here: callers open it again by its Id.
     ''' </summary>
     Public Function selDiagramma(ByVal tipo As String) As Autodesk.Civil.DatabaseServices.Profile
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument

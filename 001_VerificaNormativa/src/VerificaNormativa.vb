@@ -249,7 +249,8 @@ Partial Public Class VerificaNormativa
         Dim p1_Y As Double
         Dim p2_X As Double
         Dim p2_Y As Double
-        n = Polygon.GetUpperBound(0)
+        ' n counts the vertices, so the Mod n below pairs the last vertex with the first.
+        n = Polygon.GetUpperBound(0) + 1
         angle = 0.0#
 
         Dim Tmp As Double
@@ -387,9 +388,10 @@ Partial Public Class VerificaNormativa
 
         Dim progCKm As Double = p / 1000
         ' Builds the metre part from the fractional kilometres and pads it with zeros. For p =
-        ' 1500, the fraction 0.5 becomes "5" + "00000", giving "1+500.00". For p = 3000, the
-        ' fraction prints as "0", giving "3+000.00".
-        ctmp = (progCKm - Truncate(progCKm)).ToString.Replace("0.", "") & "00000"
+        ' 1500, the fraction 0.5 becomes "5" + "00000", giving "1+500.00" ("-1+500.00" for -1500).
+        ' For p = 3000, the fraction prints as "0", giving "3+000.00". The fraction is written
+        ' with a point whatever the culture.
+        ctmp = Abs(progCKm - Truncate(progCKm)).ToString(Globalization.CultureInfo.InvariantCulture).Replace("0.", "") & "00000"
         If p >= 0 Then
             Return Convert.ToString(System.Math.Abs(System.Math.Truncate(progCKm))) & "+" & ctmp.Substring(0, 3) & "." & ctmp.Substring(3, 2)
         Else

@@ -120,7 +120,10 @@ Public Class VerificaNormativaTests
         Dim check = tree.Nodes("7").Nodes(2).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Limitación de la aceleración centrífuga")
 
         tree.SelectedNode = check.Nodes(0)
-        Assert.Contains("c = 50,4 / V", PaletteControl(Of RichTextBox)("RichTextBox1").Text)
+        Dim rule = PaletteControl(Of RichTextBox)("RichTextBox1")
+        Assert.Contains("c = 50,4 / V", rule.Text)
+        rule.Select(rule.Text.IndexOf("Limitación de la aceleración centrífuga", rule.Text.IndexOf("---")), 10)
+        Assert.True(rule.SelectionFont.Bold)
 
         Dim doubleClick = GetType(TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         doubleClick.Invoke(tree, {New TreeNodeMouseClickEventArgs(check, MouseButtons.Left, 2, 0, 0)})
@@ -220,6 +223,80 @@ Public Class VerificaNormativaTests
         For Each spiral In spirals.Split("|"c)
             Assert.Contains("> Criterio de visibilidad verificado: A = ", ElementOf(text, spiral))
         Next
+    End Sub
+
+    ''' <summary>A flexure out of range (alignment 2) and a short straight between two curves turning apart (4).</summary>
+    <Theory>
+    <InlineData(2, "2.3", "**NO** > Relación del parámetro A de flexión no cumple (menor que 2/3 o mayor que 3/2)")>
+    <InlineData(4, "2", "> Longitud máxima de transición permitida ((A1+A2)/12,5)")>
+    Public Sub ChecksTheRuleOfASpiralGroup(alignment As Integer, element As String, line As String)
+        Open("001_GruposDeEspirales.json")
+        ChooseAlignment(alignment)
+        ChooseRoadType(0)
+
+        Command()
+
+        Assert.Empty(Shown)
+        Assert.Contains(line, ElementOf(Report(), element))
+    End Sub
+
+    ''' <summary>A curve followed by a spiral-line-spiral group that the drawing holds as a spiral-curve-spiral (alignment 3).</summary>
+    <Fact>
+    Public Sub FindsTheSpiralThatFollowsACurve()
+        Open("001_GruposDeEspirales.json")
+        ChooseAlignment(3)
+        ChooseRoadType(0)
+
+        Dim output = Command()
+
+        Assert.Empty(Shown)
+        Assert.DoesNotContain("no soportado", output)
+        Assert.DoesNotContain("no seguid", ElementOf(Report(), "3"))
+    End Sub
+
+    <Fact>
+    Public Sub ReadsTheDiagramUpToItsLastStation()
+        Dim drawing = Path.Combine(Folder, "001_diagrama_corto.json")
+        File.WriteAllText(drawing, File.ReadAllText(Path.Combine(Folder, "001_VerificaNormativa.json")).Replace("""Length"": 400", """Length"": 399.6").Replace("1620", "1609.6"))
+        Open(drawing)
+        ChooseAlignment(0)
+        ChooseRoadType(1, pickDiagram:=True)
+
+        Command("110")
+
+        Assert.Empty(Shown)
+        Assert.Contains("> Velocidad = 60, ", ElementOf(Report(), "10"))
+    End Sub
+
+    <Fact>
+    Public Sub WritesStationsWithAPointInACommaCulture()
+        Open()
+        ChooseAlignment(0)
+        ChooseRoadType(1)
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("it-IT")
+
+        Command()
+
+        Assert.Contains("desde la estación 0+000.00 a 0+300.00", ElementOf(Report(), "1"))
+    End Sub
+
+    <Fact>
+    Public Sub KeepsTheFirstClassWhenTheStoredOneIsGone()
+        Open()
+        Alignment(&H100).XData = New ResultBuffer(New TypedValue(1001, "C3DCKIT"), New TypedValue(1000, "T=Cat. A (Autostrada)"), New TypedValue(1000, "V=90"))
+        ChooseAlignment(0)
+        Dim prefilled As String = Nothing
+        ChooseRoadType(0, seen:=Sub(f) prefilled = f.ComboTipoStrada.Text)
+
+        Command()
+
+        Assert.Empty(Shown)
+        Assert.Equal("Cat. B (Extraurbana Principale)", prefilled)
+    End Sub
+
+    <Fact>
+    Public Sub FindsAPointInsideTheZoneToAvoidNearItsLastVertex()
+        Assert.Equal(1, New Plugin().InZonaEvitare(80, 10))
     End Sub
 End Class
 

@@ -281,6 +281,11 @@ Public Class VerificaNormativaTests
     End Sub
 
     <Fact>
+    Public Sub WritesAStationJustPastAKilometre()
+        Assert.Equal("1+000.05", New Plugin().ScriviProgressiva(1000.05))
+    End Sub
+
+    <Fact>
     Public Sub KeepsTheFirstClassWhenTheStoredOneIsGone()
         Open()
         Alignment(&H100).XData = New ResultBuffer(New TypedValue(1001, "C3DCKIT"), New TypedValue(1000, "T=Cat. A (Autostrada)"), New TypedValue(1000, "V=90"))

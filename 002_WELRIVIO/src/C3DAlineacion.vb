@@ -56,7 +56,7 @@ Public Class C3DAlineacion
             Dim idAligns As ObjectIdCollection = oCivilDoc.GetAlignmentIds()
 
             For Each idAlign As ObjectId In idAligns
-                lstAlign.Add(DirectCast(tr.GetObject(idAlign, OpenMode.ForWrite), Alignment))
+                lstAlign.Add(DirectCast(tr.GetObject(idAlign, OpenMode.ForRead), Alignment))
             Next
 
             tr.Commit()

@@ -12,14 +12,15 @@ Imports System.Windows
 
 ''' <summary>
 ''' Holds one alignment's superelevation data. The curve list and the four description
-''' dictionaries are Shared, so every instance reads and adds to the same copies.
+''' dictionaries are Shared, so every instance reads the same copies; the curve list holds the
+''' curves of the alignment loaded last.
 ''' </summary>
 Public Class C3DPeralte
     Public Property LSuperEcs As List(Of C3DSuperElevationCriticalStation)
     ''' <summary>
-    ''' Shared so that C3DSuperElevationCriticalStation can resolve its curve by name. Curves
-    ''' read for any alignment stay here for later instances, and Find returns the first curve
-    ''' with a matching name.
+    ''' Shared so that C3DSuperElevationCriticalStation can resolve its curve by name. Loading an
+    ''' alignment's curves replaces those of the alignment loaded before, so Find only sees the
+    ''' curves of the stations' own alignment.
     ''' </summary>
     Public Shared Property LSuperEc As List(Of C3DSuperElevationCurve) = New List(Of C3DSuperElevationCurve)
     Public Property oAlignmentId As ObjectId
@@ -126,8 +127,8 @@ Public Class C3DPeralte
     End Sub
 
     Public Function Entity_SuperElevationCurve_DameOrden() As List(Of C3DSuperElevationCurve)
-        ' Returns a new sorted list and leaves the shared list untouched. It covers curves
-        ' from every alignment loaded so far.
+        ' Returns a new sorted list and leaves the shared list untouched. It covers the curves
+        ' of the alignment loaded last.
         Return C3DPeralte.LSuperEc.OrderBy(Function(x) x.StartStation).ToList
     End Function
 
@@ -159,6 +160,7 @@ Public Class C3DPeralte
                         ' only reached in this branch.
                         If Not soloAlignment Then
                             ' rellena la ldé de ShuElevaCurves en el List(Of C3DSuperElevationCurve)
+                            C3DPeralte.LSuperEc.Clear()
                             If oAlignment.SuperelevationCurves.Count > 0 Then
                                 For Each oSuperElevationCurve As SuperelevationCurve In oAlignment.SuperelevationCurves
                                     C3DPeralte.LSuperEc.Add(New C3DSuperElevationCurve(oSuperElevationCurve))

@@ -112,7 +112,7 @@ Public Class C3DPipe
         'get height mm
         Me.height = Me.diameterIn
         'get reference alignment
-        Me.refalig = Me.diameterIn
+        Me.refalig = If(Me.oPi.RefAlignmentId.IsNull, "", Me.oPi.RefAlignmentName)
         'get start offset
         Me.startoff = ""
         'get start station 
@@ -124,21 +124,22 @@ Public Class C3DPipe
         'get reference surface
         Me.refsurface = Me.oPi.RefSurfaceName
         'get slope start
-        Me.slopestart = CStr(CInt(-(Me.oPi.Slope * 100)))
+        Me.slopestart = CStr(CInt(Me.oPi.Slope * 100))
 
         'get slope end
         Me.slopeend = CStr(CInt(Me.oPi.Slope * 100))
         'get slope
         Me.slope = CStr(CInt(Me.oPi.Slope * 100))
         'start stru
-        Dim ss As [Structure] = Me.oPi.StartStructureId.GetObject(OpenMode.ForRead)
-        ' The connected structures give the name, northing and easting columns for each end.
-        Me.startstr = ss.Name
+        Dim ss As [Structure] = If(Me.oPi.StartStructureId.IsNull, Nothing, Me.oPi.StartStructureId.GetObject(OpenMode.ForRead))
+        ' The connected structures give the name, northing and easting columns for each end; an end
+        ' with no structure leaves them empty.
+        Me.startstr = If(ss Is Nothing, "", ss.Name)
         ' Northing and easting come from the start structure, not from the pipe's own start point.
         ' Formatting follows the current culture, so the decimal separator can change between
         ' machines.
-        Me.startnor = ss.Northing.ToString("#0.0000") & "m"
-        Me.starteas = ss.Easting.ToString("#0.0000") & "m"
+        Me.startnor = If(ss Is Nothing, "", ss.Northing.ToString("#0.0000") & "m")
+        Me.starteas = If(ss Is Nothing, "", ss.Easting.ToString("#0.0000") & "m")
         ' Start invert and crown are the centreline Z minus and plus half the inner diameter, e.g.
         ' Z 100.000 with inner 0.300 gives 99.850m and 100.150m.
         Me.startinv = (Me.oPi.StartPoint.Z - Me.oPi.InnerDiameterOrWidth / 2).ToString("#0.000") & "m"
@@ -146,10 +147,10 @@ Public Class C3DPipe
         Me.startcro = (Me.oPi.StartPoint.Z + Me.oPi.InnerDiameterOrWidth / 2).ToString("#0.000") & "m"
         ss = Nothing
         'end stru
-        Dim es As [Structure] = Me.oPi.EndStructureId.GetObject(OpenMode.ForRead)
-        Me.endstr = es.Name
-        Me.endnor = es.Northing.ToString("#0.0000") & "m"
-        Me.endeas = es.Easting.ToString("#0.0000") & "m"
+        Dim es As [Structure] = If(Me.oPi.EndStructureId.IsNull, Nothing, Me.oPi.EndStructureId.GetObject(OpenMode.ForRead))
+        Me.endstr = If(es Is Nothing, "", es.Name)
+        Me.endnor = If(es Is Nothing, "", es.Northing.ToString("#0.0000") & "m")
+        Me.endeas = If(es Is Nothing, "", es.Easting.ToString("#0.0000") & "m")
         Me.endinv = (Me.oPi.EndPoint.Z - Me.oPi.InnerDiameterOrWidth / 2).ToString("#0.000") & "m"
         Me.endcen = Me.oPi.EndPoint.Z.ToString("#0.000") & "m"
         Me.endcro = (Me.oPi.EndPoint.Z + Me.oPi.InnerDiameterOrWidth / 2).ToString("#0.000") & "m"

@@ -185,7 +185,7 @@ Public Class C3DFeatureLinePoint
         Offset = oPt.Offset
         Station = oPt.Station
         XYZ = oPt.XYZ
-        Longitud = oFl.GetParameterAtPoint(XYZ) - Station
+        Longitud = oFl.GetDistanceAtParameter(oFl.GetParameterAtPoint(XYZ)) - Station
         PendienteIn = oFl.GetGradeInAtPoint(XYZ)
         PendienteOut = oFl.GetGradeOutAtPoint(XYZ)
         Elevacion = XYZ.Z

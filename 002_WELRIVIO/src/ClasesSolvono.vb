@@ -66,11 +66,18 @@ Public Class C3DStructure
         diameterIn = (oSt.InnerDiameterOrWidth * 1000).ToString("##00.000") & "mm"
         lengthIn = diameterIn
         widthIn = diameterIn
-        height = diameterIn
+        height = (oSt.RimToSumpHeight * 1000).ToString("##00.000") & "mm"
         angle = oSt.Rotation.RadToGra().ToString("00.0000") & " (d)"
-        align = angle
-        station = angle
-        offset = angle
+        ' Alignment, station and offset come from the reference alignment; without one they stay
+        ' empty.
+        If Not oSt.RefAlignmentId.IsNull Then
+            Dim oAlig As Alignment = oSt.RefAlignmentId.GetObject(OpenMode.ForRead)
+            Dim sta, off As Double
+            oAlig.StationOffset(oSt.Easting, oSt.Northing, sta, off)
+            align = oSt.RefAlignmentName
+            station = oAlig.GetStationStringWithEquations(sta) & "m"
+            offset = off.ToString("F3") & "m"
+        End If
         refsurface = oSt.RefSurfaceName
         insNort = oSt.Northing.ToString("#0.0000") & "m"
         insEast = oSt.Easting.ToString("#0.0000") & "m"

@@ -114,10 +114,6 @@ Public Class frmAlineaciones
         ' "C:\obra\Plano.Alineaciones.xlsx", next to the drawing.
         Dim sFich As String = IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.ActiveDocument.FullName, "Alineaciones.xlsx")
         Try
-            ' A workbook still open would block the delete and the writes that follow.
-            If WELVIDEX.Extensions.IsOpen(sFich) Then
-                Utiles.Process_Close("EXCEL")
-            End If
             If IO.File.Exists(sFich) Then
                 If Not WELVIDEX.Extensions.IsOpen(sFich) Then
                     Try
@@ -135,11 +131,12 @@ Public Class frmAlineaciones
             If IO.File.Exists(Conf._appEXCELBD_Alineaciones) AndAlso Not IO.File.Exists(sFich) Then
                 IO.File.Copy(Conf._appEXCELBD_Alineaciones, sFich, True)
             End If
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
-            Exit Sub
+        Catch ex As System.Exception
         End Try
 
-        If Not IO.File.Exists(sFich) Then
+        ' A workbook still open would block the writes that follow, so it is reported and left as
+        ' it is.
+        If Not IO.File.Exists(sFich) OrElse WELVIDEX.Extensions.IsOpen(sFich) Then
             MsgBox("Error con fichero " + sFich)
             Exit Sub
         End If

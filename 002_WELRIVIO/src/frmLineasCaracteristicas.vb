@@ -161,9 +161,6 @@ Public Class frmLineasCaracteristicas
     Dim fl As String = IO.Path.ChangeExtension(Application.AcadApplication.ActiveDocument.FullName, _
                                                                           "LineasCaracteristicas.xlsx")
     Try
-      ' An open workbook cannot be deleted and replaced, so Excel is closed before the old copy is
-      ' removed.
-      If WELVIDEX.Extensions.IsOpen(fl) Then Call Utiles.Process_Close("EXCEL")
       If IO.File.Exists(fl) Then
         If Not WELVIDEX.Extensions.IsOpen(fl) Then
           Try
@@ -180,11 +177,14 @@ Public Class frmLineasCaracteristicas
           IO.File.Copy(Conf._appEXCELBD_Alineaciones, fl, False)
         End If
       End If
-    Catch ex As Autodesk.AutoCAD.Runtime.Exception
-      Exit Sub
+    Catch ex As System.Exception
     End Try
-    If Not IO.File.Exists(fl) Then
+    ' An open workbook cannot be deleted and replaced, so it is reported and left as it is, and the
+    ' tree and the export are enabled again.
+    If Not IO.File.Exists(fl) OrElse WELVIDEX.Extensions.IsOpen(fl) Then
       MsgBox("Error con fichero " & fl)
+      Me.tvLineasC.Enabled = True
+      btnInforme.Enabled = True
       Exit Sub
     End If
     ' This counts every row written: one header row per line plus one row per point. Lines of 10

@@ -120,6 +120,7 @@ Public Class frmPeraltes
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Debug.Print(ex.ToString())
+            MsgBox(ex.Message)
         End Try
 
         Me.tvPeraltes.Enabled = True
@@ -143,10 +144,6 @@ Public Class frmPeraltes
         ' The spreadsheet sits beside the drawing: "Eje.dwg" becomes "Eje.Peraltes.xlsx".
         Dim ficheroExcel As String = System.IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.ActiveDocument.FullName, "Peraltes.xlsx")
         Try
-            If WELVIDEX.Extensions.IsOpen(ficheroExcel) = True Then
-                Utiles.Process_Close("EXCEL")
-            End If
-
             ' A failed delete is ignored. The old file then stays, the copy below is skipped, and
             ' the export writes over its sheets.
             If System.IO.File.Exists(ficheroExcel) AndAlso WELVIDEX.Extensions.IsOpen(ficheroExcel) = False Then
@@ -163,11 +160,14 @@ Public Class frmPeraltes
                     System.IO.File.Copy(CONFIGURACION.Conf._appEXCELBD_Alineaciones, ficheroExcel, overwrite:=False)
                 End If
             End If
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
-            Exit Sub
+        Catch ex As System.Exception
         End Try
-        If System.IO.File.Exists(ficheroExcel) = False Then
+        ' A workbook still open is reported and left as it is; the tree and the export are enabled
+        ' again.
+        If System.IO.File.Exists(ficheroExcel) = False OrElse WELVIDEX.Extensions.IsOpen(ficheroExcel) Then
             MsgBox("Error con fichero " & ficheroExcel)
+            Me.tvPeraltes.Enabled = True
+            Me.btnInforme.Enabled = True
             Exit Sub
         End If
 

@@ -210,11 +210,6 @@ Public Class frmPipes
         ' given text.
         Dim stExcel As String = System.IO.Path.ChangeExtension(AcadApplication.ActiveDocument.FullName, "Pipes.xlsx")
         Try
-            ' The workbook must not be held open, because it is deleted, recreated from the
-            ' template and rewritten sheet by sheet below.
-            If WELVIDEX.Extensions.IsOpen(stExcel) Then
-                WELVIDEX.Utiles.Process_Close("EXCEL")
-            End If
             ' If the delete fails, the old workbook stays in place, the template copy below is
             ' skipped, and the export writes over the previous file's sheets.
             If System.IO.File.Exists(stExcel) AndAlso Not WELVIDEX.Extensions.IsOpen(stExcel) Then
@@ -228,12 +223,15 @@ Public Class frmPipes
             If System.IO.File.Exists(CONFIGURACION.Conf._appEXCELBD_Alineaciones) AndAlso Not System.IO.File.Exists(stExcel) Then
                 System.IO.File.Copy(CONFIGURACION.Conf._appEXCELBD_Alineaciones, stExcel, False)
             End If
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
-            Exit Sub
+        Catch ex As System.Exception
         End Try
 
-        If Not System.IO.File.Exists(stExcel) Then
+        ' The workbook must not be held open, because it is rewritten sheet by sheet below: one still
+        ' open is reported and left as it is, and the tree and the export are enabled again.
+        If Not System.IO.File.Exists(stExcel) OrElse WELVIDEX.Extensions.IsOpen(stExcel) Then
             MsgBox("Error con fichero " & stExcel)
+            tvPipes.Enabled = True
+            btnInforme.Enabled = True
             Exit Sub
         End If
 

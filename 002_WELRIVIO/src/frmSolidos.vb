@@ -72,8 +72,9 @@ Public Class frmSolidos
 
     Private Sub tvSolidos_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles tvSolidos.AfterSelect
         If e.Node Is Nothing Then Exit Sub
-        ' Only mouse picks highlight the entity; programmatic selection changes are ignored.
-        If Not e.Action = TreeViewAction.ByMouse Then Exit Sub
+        ' Only mouse picks highlight the entity; keyboard picks show its data alone, and programmatic
+        ' selection changes are ignored.
+        If e.Action = TreeViewAction.Unknown Then Exit Sub
 
         txtDatos.Text = ""
 
@@ -85,10 +86,10 @@ Public Class frmSolidos
 
         Dim ľEnts As New List(Of Autodesk.AutoCAD.Interop.Common.AcadEntity)
         Try
-            If Not Handle = "" Then
+            If e.Action = TreeViewAction.ByMouse AndAlso Not Handle = "" Then
                 ľEnts.Add(Eventos.COMDoc.HandleToObject(Handle))
                 WELVIDEX.A2acad.Seleccion_CreaResaltaTiempo(ľEnts, 2000, True)
-            ElseIf Not ObjectId = "" Then
+            ElseIf e.Action = TreeViewAction.ByMouse AndAlso Not ObjectId = "" Then
                 ľEnts.Add(Eventos.COMDoc.ObjectIdToObject(CLng(ObjectId)))
                 WELVIDEX.A2acad.Seleccion_CreaResaltaTiempo(ľEnts, 2000, True)
             End If
@@ -118,17 +119,26 @@ Public Class frmSolidos
         ' The workbook sits beside the drawing with the same name, so Tramo.dwg gives Tramo.xlsx.
         Dim ľLibro As String = IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.ActiveDocument.FullName, ".xlsx")
 
-        ' Closing Excel releases the lock so the old workbook can be deleted. If deletion fails,
-        ' the template is not copied and the old workbook is overwritten cell by cell.
-        If WELVIDEX.Extensions.IsOpen(ľLibro) Then WELVIDEX.Utiles.Process_Close("EXCEL")
+        ' If deletion fails, the template is not copied and the old workbook is overwritten cell by
+        ' cell.
         If IO.File.Exists(ľLibro) AndAlso Not WELVIDEX.Extensions.IsOpen(ľLibro) Then
             Try
                 IO.File.Delete(ľLibro)
             Catch ex As Exception
             End Try
         End If
-        ' Without the template and without an existing workbook, no rows are written.
-        If IO.File.Exists(CONFIGURACION.Conf._appEXCELBD_Solidos) AndAlso Not IO.File.Exists(ľLibro) Then IO.File.Copy(CONFIGURACION.Conf._appEXCELBD_Solidos, ľLibro, True)
+        ' A drawing never saved has no name to put the workbook beside, and a copy can fail: with no
+        ' workbook, or with one still open, the export is reported and stops.
+        Try
+            If IO.File.Exists(CONFIGURACION.Conf._appEXCELBD_Solidos) AndAlso Not IO.File.Exists(ľLibro) Then IO.File.Copy(CONFIGURACION.Conf._appEXCELBD_Solidos, ľLibro, True)
+        Catch ex As Exception
+        End Try
+        If Not IO.File.Exists(ľLibro) OrElse WELVIDEX.Extensions.IsOpen(ľLibro) Then
+            MsgBox("Error con fichero " & ľLibro)
+            tvSolidos.Enabled = True
+            btnInforme.Enabled = True
+            Exit Sub
+        End If
 
         Dim listaSolidos As New List(Of Dictionary(Of String, String))
         For Each t As Windows.Forms.TreeNode In tvSolidos.Nodes

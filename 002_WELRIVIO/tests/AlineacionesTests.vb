@@ -1,3 +1,4 @@
+Imports Autodesk.AutoCAD.DatabaseServices
 Imports CONFIGURACION
 Imports WELRIVIO
 
@@ -21,6 +22,9 @@ Public Class AlineacionesTests
         Assert.Equal({"3", "3", "Line", "80.000m", "61.352g"}, filas(5).Take(5))
         Control(Of Button)(f, "btnBuscar").PerformClick()
         Assert.Equal(filas, Rejilla(Control(Of DataGridView)(f, "dgvDatos")))
+        Dim db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim eje As New C3DAlig(db.GetObjectId(False, New Handle(&H100), 0).GetObject(OpenMode.ForRead))
+        Assert.Equal(filas(1).Skip(2).Take(6), eje.LEnt(0).LSub(0).ToArray.Skip(3).Take(6))
 
         Informe(f)
         Dim libro As String = Path.Combine(Carpeta, "002_WELRIVIO.Alineaciones.xlsx")
@@ -70,13 +74,66 @@ Public Class AlineacionesTests
     End Sub
 
     <Fact>
-    Public Sub AWorkbookHeldOpenIsLeftAsItIs()
-        Dim libro As String = Path.Combine(Carpeta, "002_WELRIVIO.Alineaciones.xlsx")
-        File.WriteAllText(libro, "abierto")
+    Public Sub AlignmentsOnALockedLayerAreListed()
+        Dim db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim capas As LayerTable = db.LayerTableId.GetObject(OpenMode.ForRead)
+        CType(capas("C-EJES").GetObject(OpenMode.ForWrite), LayerTableRecord).IsLocked = True
         AutoCADHost.RunScript("WELRIVIOALINEACIONES")
-        Using abierto As New FileStream(libro, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
-            Informe(frmAl)
+        Assert.Equal("Total = 2", Control(Of Label)(frmAl, "txtTotal").Text)
+    End Sub
+
+    ''' <summary>
+    ''' A spreadsheet program of the user's (a process named EXCEL) stays running, and the workbook held open is
+    ''' reported and left as it is, in every window that writes one.
+    ''' </summary>
+    <Theory>
+    <InlineData("WELRIVIOALINEACIONES", "Alineaciones.xlsx")>
+    <InlineData("WELRIVIOPERALTES", "Peraltes.xlsx")>
+    <InlineData("WELRIVIOPIPES", "Pipes.xlsx")>
+    <InlineData("WELRIVIOLINEASCARACTERISTICAS", "LineasCaracteristicas.xlsx")>
+    <InlineData("WELRIVIODATOS", ".xlsx")>
+    Public Sub AWorkbookHeldOpenIsReportedAndLeftAsItIs(comando As String, extension As String)
+        Dim libro As String = Path.ChangeExtension(Dibujo, extension)
+        Dim visto As String = Nothing
+        File.WriteAllText(libro, "abierto")
+        File.Copy("/bin/sleep", Path.Combine(Carpeta, "EXCEL"))
+        Using hoja As Process = Process.Start(Path.Combine(Carpeta, "EXCEL"), "60")
+            Try
+                AutoCADHost.RunScript(comando)
+                Using abierto As New FileStream(libro, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                    Dialogs.AnswerMessageBox(Sub(c, t) visto = t)
+                    Informe(Application.OpenForms.Cast(Of Form).Last)
+                End Using
+                Assert.False(hoja.HasExited)
+            Finally
+                If Not hoja.HasExited Then hoja.Kill()
+            End Try
         End Using
+        Assert.Equal("Error con fichero " & libro, visto)
         Assert.Equal("abierto", File.ReadAllText(libro))
+    End Sub
+
+    ''' <summary>
+    ''' A template that can't be copied (held open by another program) is reported, and the window can be used again.
+    ''' </summary>
+    <Theory>
+    <InlineData("WELRIVIOALINEACIONES", "tvAlineaciones", "Alineaciones.xlsx", "Alineaciones.xlsx")>
+    <InlineData("WELRIVIOPERALTES", "tvPeraltes", "Peraltes.xlsx", "Alineaciones.xlsx")>
+    <InlineData("WELRIVIOPIPES", "tvPipes", "Pipes.xlsx", "Alineaciones.xlsx")>
+    <InlineData("WELRIVIOLINEASCARACTERISTICAS", "tvCorredores", "LineasCaracteristicas.xlsx", "Alineaciones.xlsx")>
+    <InlineData("WELRIVIODATOS", "tvSolidos", ".xlsx", "Solidos.xlsx")>
+    Public Sub ATemplateThatCannotBeCopiedIsReportedAndTheWindowStaysInUse(comando As String, arbol As String, extension As String, plantilla As String)
+        Dim libro As String = Path.ChangeExtension(Dibujo, extension)
+        Dim visto As String = Nothing
+        AutoCADHost.RunScript(comando)
+        Dim f As Form = Application.OpenForms.Cast(Of Form).Last
+        Using bloqueada As New FileStream(Path.Combine(Conf._appfolder, "Plantillas", plantilla), FileMode.Open, FileAccess.Read, FileShare.None)
+            Dialogs.AnswerMessageBox(Sub(c, t) visto = t)
+            Informe(f)
+        End Using
+        Assert.Equal("Error con fichero " & libro, visto)
+        Assert.False(File.Exists(libro))
+        Assert.True(Control(Of TreeView)(f, arbol).Enabled)
+        Assert.True(Control(Of Button)(f, "btnInforme").Enabled)
     End Sub
 End Class

@@ -1,3 +1,4 @@
+Imports Autodesk.AutoCAD.DatabaseServices
 Imports WELRIVIO
 
 Public Class PeraltesTests
@@ -32,6 +33,20 @@ Public Class PeraltesTests
         Assert.Equal({"Eje 1", "Eje 2"}, Hojas(libro))
         Assert.Equal({"Curva 1", "0+260.00m", "NORMAL_CROWN_BEGIN", "0", "-2.0%"}, Celda(libro, 1, "A10:E10"))
         Assert.Equal({"Slope Curve", ""}, Celda(libro, 2, "A5:A6"))
+    End Sub
+
+    <Fact>
+    Public Sub EachAlignmentsStationsTakeItsOwnCurveOnce()
+        File.WriteAllText(Dibujo, File.ReadAllText(Dibujo).Replace("""StartingStation"": 1000,", """StartingStation"": 1000, ""SuperelevationCurves"": [{ ""Name"": ""Curva 1"", " &
+                          """StartStation"": 1010, ""EndStation"": 1040, ""CriticalStations"": [{ ""Station"": 1010, ""StationType"": ""NORMAL_CROWN_END"" }] }],"))
+        AutoCADHost.Open(Dibujo)
+        Dim db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim eje2 = db.GetObjectId(False, New Handle(&H101), 0)
+        Dim peralte As New C3DPeralte(db.GetObjectId(False, New Handle(&H100), 0), False)
+        peralte = New C3DPeralte(eje2, False)
+        Assert.Equal(1010.0, peralte.LSuperEcs.Single.oSuperEC.StartStation)
+        peralte = New C3DPeralte(eje2, False)
+        Assert.Equal({1010.0}, peralte.Entity_SuperElevationCurve_DameOrden.Select(Function(c) c.StartStation))
     End Sub
 
     <Fact>

@@ -1,3 +1,4 @@
+Imports Autodesk.AutoCAD.DatabaseServices
 Imports WELRIVIO
 
 Public Class PipesTests
@@ -5,6 +6,10 @@ Public Class PipesTests
 
     <Fact>
     Public Sub WELRIVIOPIPESListsEachNetworksPartsAndWritesTheWorkbook()
+        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim pozo As Autodesk.Civil.DatabaseServices.Structure = db.GetObjectId(False, New Handle(&H510), 0).GetObject(OpenMode.ForWrite)
+        pozo.RefAlignmentId = db.GetObjectId(False, New Handle(&H100), 0)
+        pozo.RimToSumpHeight = 3.5
         AutoCADHost.RunScript("WELRIVIOPIPES")
         Dim f As Form = frmPi
         Dim tv = Control(Of TreeView)(f, "tvPipes")
@@ -18,7 +23,8 @@ Public Class PipesTests
         Assert.Equal({"40.000m", "40.002m", "38.800m", "38.802m", "N90°0'0.00""E"}, tubos(1).Skip(34).Take(5))
         Dim pozos As List(Of String()) = Rejilla(Control(Of DataGridView)(f, "dgvStructure"))
         Assert.Equal({"Pozo 1", "Pozo 2"}, pozos.Skip(1).Select(Function(r) r(1)))
-        Assert.Equal({"30.0000 (d)", "30.0000 (d)", "30.0000 (d)", "30.0000 (d)", "Terreno", "1950.0000m", "1010.0000m", "100.000m", "1"}, pozos(1).Skip(12).Take(9))
+        Assert.Equal({"3500.000mm", "30.0000 (d)", "Eje 1", "0+010.00m", "50.000m", "Terreno", "1950.0000m", "1010.0000m", "100.000m", "1"}, pozos(1).Skip(11).Take(10))
+        Assert.Equal({"00.0000 (d)", "", "", "", "Terreno"}, pozos(2).Skip(12).Take(5))
 
         tv.SelectedNode = tv.Nodes(1)
         Assert.Equal(3, Control(Of TabControl)(f, "tabDatos").TabPages.Count)
@@ -36,6 +42,16 @@ Public Class PipesTests
         Assert.Equal({"Status", "Tubo 1", "Energy Grade Line Down", "97.000m"}, Celda(libro, 1, "A5:A5").Concat(Celda(libro, 1, "B6:B6")).Concat(Celda(libro, 1, "BC5:BC6")))
         Assert.Equal({"Pozo 2", "1"}, Celda(libro, 2, "B7:B7").Concat(Celda(libro, 2, "U7:U7")))
         Assert.Equal({"Válvula 1", "1040.0000m"}, Celda(libro, 5, "A6:A6").Concat(Celda(libro, 5, "J6:J6")))
+    End Sub
+
+    <Fact>
+    Public Sub APipeWithNoStructureAtItsEndIsListed()
+        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        CType(db.GetObjectId(False, New Handle(&H520), 0).GetObject(OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Pipe).EndStructureId = ObjectId.Null
+        AutoCADHost.RunScript("WELRIVIOPIPES")
+        Control(Of Button)(frmPi, "btnBuscar").PerformClick()
+        Dim tubos As List(Of String()) = Rejilla(Control(Of DataGridView)(frmPi, "dgvPipe"))
+        Assert.Equal({"Pozo 1", "1950.0000m", "1010.0000m", "97.000m", "97.200m", "97.400m", "", "", "", "96.600m"}, tubos(1).Skip(20).Take(10))
     End Sub
 
     <Fact>

@@ -96,10 +96,11 @@ Public Module Extensions
     Sub Zoom(ByVal ed As Editor, ByVal extents As Extents3d)
         Using view As ViewTableRecord = ed.GetCurrentView()
             Dim NewViewMatrix As Matrix3d
-            ' Maps world coordinates into the view plane, so extents must be in world coordinates.
-            NewViewMatrix = Matrix3d.Rotation(-view.ViewTwist, view.ViewDirection, view.Target) *
+            ' Maps world coordinates into the view plane (the inverse of the view's own placement
+            ' in the world), so extents must be in world coordinates.
+            NewViewMatrix = (Matrix3d.Rotation(-view.ViewTwist, view.ViewDirection, view.Target) *
                     Matrix3d.Displacement(view.Target - Point3d.Origin) *
-                    Matrix3d.PlaneToWorld(view.ViewDirection).Inverse()
+                    Matrix3d.PlaneToWorld(view.ViewDirection)).Inverse()
             extents.TransformBy(NewViewMatrix)
             ' Width and height are measured after the transform, in view coordinates.
             view.Width = extents.MaxPoint.X - extents.MinPoint.X

@@ -51,6 +51,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (IsNull) throw new AcException(ErrorStatus.NullObjectId);
             var obj = _db.Find(_handle) ?? throw new AcException(ErrorStatus.InvalidInput, "No object with handle " + Handle);
             if (obj.IsErased && !openErased) throw new AcException(ErrorStatus.WasErased);
+            // An entity on a locked layer can't be opened for write unless the open forces it.
+            if (mode == OpenMode.ForWrite && !forceOpenOnLockedLayer && obj is Entity e && !e.LayerId.IsNull
+                && ((LayerTableRecord)e.LayerId.GetObject(OpenMode.ForRead)).IsLocked)
+                throw new AcException(ErrorStatus.OnLockedLayer);
             return obj;
         }
 
@@ -323,7 +327,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public DBObject GetObject(ObjectId id, OpenMode mode) => id.GetObject(mode);
         public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased) => id.GetObject(mode, openErased);
-        public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased, bool forceOpenOnLockedLayer) => id.GetObject(mode, openErased);
+        public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased, bool forceOpenOnLockedLayer) => id.GetObject(mode, openErased, forceOpenOnLockedLayer);
 
         public void AddNewlyCreatedDBObject(DBObject obj, bool add)
         {

@@ -121,6 +121,7 @@ namespace Autodesk.AutoCAD.Runtime
         BadLayerName = 230,
         InvalidSymbolTableName = 129,
         WrongObjectType = 136,
+        OnLockedLayer = 288,
     }
 
     /// <summary>The host's exception: derives from System.Exception as callers catch it by this type.</summary>

@@ -1,8 +1,9 @@
 // Stand-in for the AutoCAD / Civil 3D API (gravity pipe networks of Autodesk.Civil.DatabaseServices): written from what the project calls.
 // A "Network" is an object of the drawing; its parts name it in "NetworkId". A "Pipe" runs from "StartPoint" to
 // "EndPoint" between the structures "StartStructureId" and "EndStructureId"; a "Structure" stands at "Location".
-// Lengths, slopes, bearings and connections follow from that geometry; covers, grade lines, sizes, shapes and flow data
-// are data that the drawing holds, given back as they are.
+// Lengths, slopes, bearings and connections follow from that geometry; covers, grade lines, sizes (a structure's
+// "RimToSumpHeight" among them), shapes, flow data and a part's reference alignment ("RefAlignmentId") are data that
+// the drawing holds, given back as they are.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -67,8 +68,11 @@ namespace Autodesk.Civil.DatabaseServices
         public string RefSurfaceName { get; set; } = "";
         [JsonProperty]
         public double InnerDiameterOrWidth { get; set; }
+        [JsonProperty]
+        public ObjectId RefAlignmentId { get; set; }
 
         public PartDataRecord PartData => new PartDataRecord(Fields);
+        public string RefAlignmentName => RefAlignmentId.IsNull ? "" : ((Alignment)RefAlignmentId.GetObject(OpenMode.ForRead)).Name;
         public string NetworkName => NetworkId.IsNull ? "" : ((Network)NetworkId.GetObject(OpenMode.ForRead)).Name;
     }
 
@@ -137,6 +141,8 @@ namespace Autodesk.Civil.DatabaseServices
         public double Rotation { get; set; }
         [JsonProperty]
         public double RimElevation { get; set; }
+        [JsonProperty]
+        public double RimToSumpHeight { get; set; }
 
         public double Northing => Location.Y;
         public double Easting => Location.X;

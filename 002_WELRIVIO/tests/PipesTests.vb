@@ -6,10 +6,6 @@ Public Class PipesTests
 
     <Fact>
     Public Sub WELRIVIOPIPESListsEachNetworksPartsAndWritesTheWorkbook()
-        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
-        Dim pozo As Autodesk.Civil.DatabaseServices.Structure = db.GetObjectId(False, New Handle(&H510), 0).GetObject(OpenMode.ForWrite)
-        pozo.RefAlignmentId = db.GetObjectId(False, New Handle(&H100), 0)
-        pozo.RimToSumpHeight = 3.5
         AutoCADHost.RunScript("WELRIVIOPIPES")
         Dim f As Form = frmPi
         Dim tv = Control(Of TreeView)(f, "tvPipes")

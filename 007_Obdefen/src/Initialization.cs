@@ -20,9 +20,9 @@ namespace Obdefen
         public object Showmessage { get; private set; }
 
         [CommandMethod("CECuantifica")]
-        public void cmdMyFirst()
+        public void CECuantifica()
         {
-            Editor prueba = AcadApp.DocumentManager.MdiActiveDocument.Editor; 
+            Editor editor = AcadApp.DocumentManager.MdiActiveDocument.Editor; 
             CivilDocument doc = CivilApplication.ActiveDocument;
 
             Database acDb = HostApplicationServices.WorkingDatabase;
@@ -47,8 +47,8 @@ namespace Obdefen
                     {
                     Autodesk.AutoCAD.DatabaseServices.Entity entity = tr.GetObject(entId, OpenMode.ForRead) as Autodesk.AutoCAD.DatabaseServices.Entity;
 
-                        string tipe = entity.GetType().Name.ToString();
-                        string queue = @"'" + entity.Handle;
+                        string tipo = entity.GetType().Name;
+                        string handle = @"'" + entity.Handle;
                        
                         string Layer = entity.Layer;
 
@@ -60,7 +60,7 @@ namespace Obdefen
                         string comma = ",";
                         int round = 5;
 
-                        if (tipe == "Solid3d")
+                        if (tipo == "Solid3d")
                         {
 
                             Solid3d solido = entity as Solid3d;
@@ -70,7 +70,7 @@ namespace Obdefen
                             Volume = solido.MassProperties.Volume;
                             Volume = Math.Round(Volume , round);
 
-                            string csvLine = field(Layer) + comma + tipe + comma + field(material) + comma + Volume.ToString(CultureInfo.InvariantCulture) + comma + Area.ToString(CultureInfo.InvariantCulture) + comma + queue;
+                            string csvLine = field(Layer) + comma + tipo + comma + field(material) + comma + Volume.ToString(CultureInfo.InvariantCulture) + comma + Area.ToString(CultureInfo.InvariantCulture) + comma + handle;
 
                             csvLines.Add(csvLine);
 
@@ -80,7 +80,7 @@ namespace Obdefen
                     }
                 }
 
-                prueba.WriteMessage("Se ha creado el archivoo c:/Obdefen/Volumenes_Solidos.csv");
+                editor.WriteMessage("Se ha creado el archivoo c:/Obdefen/Volumenes_Solidos.csv");
                 tr.Commit();
                 try
                 {

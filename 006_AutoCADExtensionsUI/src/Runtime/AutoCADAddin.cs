@@ -88,7 +88,7 @@ namespace AutoCAD.Extensions.UI.Runtime
             }
         }
 
-        public virtual AddinTabAttribute DefaultAddinTabId => new AddinTabAttribute("RBN_00012112");
+        public virtual AddinTabAttribute DefaultAddinTabId => new AddinTabAttribute(AddinTabId.AutoCADAddins);
 
         public ILogger Logger { get; }
 

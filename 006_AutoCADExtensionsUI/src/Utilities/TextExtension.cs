@@ -99,8 +99,7 @@ namespace AutoCAD.Extensions.UI.Utilities
             if (resName.EndsWith(".resources"))
                 resName = resName.Substring(0, resName.Length - 10);
 
-            var mananger = new ResourceManager(resName, assembly);
-            return mananger;
+            return new ResourceManager(resName, assembly);
         }
         private string PrepareText(string text)
         {
@@ -120,7 +119,7 @@ namespace AutoCAD.Extensions.UI.Utilities
             {
                 var uriContext = (IUriContext)serviceProvider.GetService(typeof(IUriContext));
 
-                var target = (Uri)uriContext?.BaseUri;
+                var target = uriContext?.BaseUri;
 
                 var rootObject = (IRootObjectProvider)serviceProvider.GetService(typeof(IRootObjectProvider));
                 var rootOb = rootObject?.RootObject;

@@ -37,8 +37,8 @@ namespace AutoCAD.Extensions.UI.Controls
 
         static void ObjectIdChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            var listBoxItem = (ComboBoxItem<T>)d;
-            listBoxItem.UpdateFromObjectId((ObjectId<T>)e.NewValue);
+            var comboBoxItem = (ComboBoxItem<T>)d;
+            comboBoxItem.UpdateFromObjectId((ObjectId<T>)e.NewValue);
         }
 
         protected void UpdateFromObjectId(ObjectId<T> objectId)

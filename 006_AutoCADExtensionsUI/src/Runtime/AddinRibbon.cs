@@ -53,9 +53,9 @@ namespace AutoCAD.Extensions.UI.Runtime
 
             var normalMethods = methods.Where(m => !m.GetCustomAttribute<AbstractRibbonButtonAttribute>().InSlideOut).ToArray();
 
-            foreach (var r in CreatePanels(normalMethods))
+            foreach (var rowPanel in CreatePanels(normalMethods))
             {
-                panelSource.Items.Add(r);
+                panelSource.Items.Add(rowPanel);
             }
 
             var slideOutMethods = methods.Where(m => m.GetCustomAttribute<AbstractRibbonButtonAttribute>().InSlideOut).ToArray();
@@ -63,9 +63,9 @@ namespace AutoCAD.Extensions.UI.Runtime
             {
                 panelSource.Items.Add(new RibbonPanelBreak());
 
-                foreach (var r in CreatePanels(slideOutMethods))
+                foreach (var rowPanel in CreatePanels(slideOutMethods))
                 {
-                    panelSource.Items.Add(r);
+                    panelSource.Items.Add(rowPanel);
                 }
             }
 
@@ -215,9 +215,9 @@ namespace AutoCAD.Extensions.UI.Runtime
                     {
                         addinCommand.Invoke(_addin, new object[] { button.IsChecked });
                     }
-                    catch (Exception ee)
+                    catch (Exception exception)
                     {
-                        Application.DocumentManager.CurrentDocument.Editor.WriteMessage(ee.ToString());
+                        Application.DocumentManager.CurrentDocument.Editor.WriteMessage(exception.ToString());
                     }
                 };
             }

@@ -52,12 +52,12 @@ namespace AutoCAD.Extensions.UI.Runtime
             get
             {
                 if (_addinTabTitle != null) return _addinTabTitle;
-                var noBuiltInId =
+                var idField =
                      typeof(AddinTabId).GetFields().Where(f => f.FieldType == typeof(string)).SingleOrDefault(f =>
                       (string)f.GetValue(null) == AddinTabId);
-                if (noBuiltInId == null) return AddinTabId;
+                if (idField == null) return AddinTabId;
 
-                var displayAttribute = noBuiltInId.GetCustomAttribute<DisplayAttribute>();
+                var displayAttribute = idField.GetCustomAttribute<DisplayAttribute>();
                 if (displayAttribute == null) return AddinTabId;
 
                 return displayAttribute.GetName();

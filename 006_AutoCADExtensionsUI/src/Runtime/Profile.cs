@@ -20,10 +20,10 @@ namespace AutoCAD.Extensions.UI.Runtime
 
         public Profile(IConfigurationSection global, string name)
         {
-            var di = new DirectoryInfo(
+            var allUsersFolder = new DirectoryInfo(
                 (string)global.ReadProperty("AllUsersFolder", string.Empty));
 
-            DataDir = di.CreateSubdirectory("Data");
+            DataDir = allUsersFolder.CreateSubdirectory("Data");
             Name = name;
         }
 

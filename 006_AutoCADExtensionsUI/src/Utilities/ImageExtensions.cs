@@ -62,8 +62,8 @@ namespace AutoCAD.Extensions.UI.Utilities
                     case Canvas childCanvas:
                         group.Children.Add(childCanvas.ToDrawingGroup());
                         break;
-                    case Path path2:
-                        group.Children.Add(path2.ToDrawing());
+                    case Path path:
+                        group.Children.Add(path.ToDrawing());
                         break;
                 }
 

@@ -121,28 +121,28 @@ namespace AutoCAD.Extensions.UI.Utilities
 
                 var target = uriContext?.BaseUri;
 
-                var rootObject = (IRootObjectProvider)serviceProvider.GetService(typeof(IRootObjectProvider));
-                var rootOb = rootObject?.RootObject;
+                var rootObjectProvider = (IRootObjectProvider)serviceProvider.GetService(typeof(IRootObjectProvider));
+                var rootObject = rootObjectProvider?.RootObject;
 
                 Assembly assembly;
-                if (rootOb is ResourceDictionary)
+                if (rootObject is ResourceDictionary)
                 {
                     var assemblyName = target.GetComponents(UriComponents.Path, UriFormat.Unescaped).Split(';')[0];
 
                     assembly = AppDomain.CurrentDomain.GetAssemblies().FirstOrDefault((a) => a.GetName().Name == assemblyName);
                 }
                 else
-                    assembly = rootOb?.GetType().Assembly;
+                    assembly = rootObject?.GetType().Assembly;
 
                 if (assembly != null && target != null)
                 {
-                    var hash = assembly.FullName + "_" + target.AbsoluteUri + "_" + (String.IsNullOrEmpty(this.Resource) ? "__DEFAULT__" : this.Resource);
+                    var cacheKey = assembly.FullName + "_" + target.AbsoluteUri + "_" + (String.IsNullOrEmpty(this.Resource) ? "__DEFAULT__" : this.Resource);
 
                     ResourceManager resourceManager;
-                    if (!_resourcesManagers.TryGetValue(hash, out resourceManager))
+                    if (!_resourcesManagers.TryGetValue(cacheKey, out resourceManager))
                     {
                         resourceManager = this.CreateResourceManager(target, assembly);
-                        _resourcesManagers[hash] = resourceManager;
+                        _resourcesManagers[cacheKey] = resourceManager;
                     }
                     value = resourceManager?.GetString(this.Key);
                 }

@@ -82,7 +82,7 @@ namespace AutoCAD.Extensions.UI.Runtime
             _addinPanel = null;
 
             var addedTabs = RibbonServices.RibbonPaletteSet.RibbonControl.Tabs
-                .Where(builtin => AddinTabIds.Any(declared => builtin.Id == declared.AddinTabId)).ToHashSet();
+                .Where(existing => AddinTabIds.Any(declared => existing.Id == declared.AddinTabId)).ToHashSet();
 
             foreach (var notBuiltin in AddinTabIds.Where(id => !id.IsBuiltin))
             {

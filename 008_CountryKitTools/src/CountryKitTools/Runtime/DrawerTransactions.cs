@@ -46,7 +46,7 @@ namespace CountryKitTools.Runtime
         {
             DBText dbTxt = new DBText();
             dbTxt.Height = txtHeight;
-            dbTxt.Layer = "C-ANOT-CC-VERT";
+            dbTxt.Layer = Resources.App_Constants.LAYER_CC_LABEL_NAME;
             dbTxt.Position = insPt;
             dbTxt.TextString = txtValue;
             blkRec.AppendEntity(dbTxt);

@@ -42,7 +42,7 @@ namespace CountryKitTools.Utils
         internal static void Tag(Polyline pl,int plStartIndex,bool isNextDirection, int startIndex, double txtHeight)
         {
             if (pl == null) return;
-            new AutoCADLayer("C-ANOT-CC-VERT", Resources.App_Constants.LAYER_CC_TXT_COLOR);
+            new AutoCADLayer(Resources.App_Constants.LAYER_CC_LABEL_NAME, Resources.App_Constants.LAYER_CC_TXT_COLOR);
             //Invoca la transaccion de escritura de etiquetas de polilineas
             TransactionVoidWrapper<object> trDraw = new TransactionVoidWrapper<object>(DrawerTransactions.DrawPolylineVertices);
             trDraw.Run(pl,startIndex,isNextDirection,plStartIndex,txtHeight);

@@ -28,7 +28,7 @@ namespace CountryKitTools.Utils
             UseXY = true;
             Min = ptMin; Max = ptMax; Size = size;
             Style = GridStyleUTM.Lines;
-            Layer = new AutoCADLayer("C-Reticula-UTM", Resources.App_Constants.LAYER_GRID_COLOR);
+            Layer = new AutoCADLayer(Resources.App_Constants.LAYER_GRID_NAME, Resources.App_Constants.LAYER_GRID_COLOR);
 
             ColumnCount = (int)Math.Round(Math.Abs(ptMax.X - ptMin.X) / size);
             RowCount = (int)Math.Round(Math.Abs(ptMax.Y - ptMin.Y) / size);
@@ -224,14 +224,14 @@ namespace CountryKitTools.Utils
             if (UseXY)
             {
                 //Usa Coordenadas XY
-                format1 = "Y= {0:N2}";
-                format2 = "X= {0:N2}";
+                format1 = App_Constants.Y_AXIS_FORMAT;
+                format2 = App_Constants.X_AXIS_FORMAT;
             }
             else
             {
                 //Usa Coordenadas NE
-                format1 = "N= {0:N2}";
-                format2 = "E= {0:N2}";
+                format1 = App_Constants.N_AXIS_FORMAT;
+                format2 = App_Constants.E_AXIS_FORMAT;
             }
         }
 
@@ -250,7 +250,7 @@ namespace CountryKitTools.Utils
 			txt.TextString = txtString;
 			txt.Position = insPt;
 			txt.Rotation = rotation;
-			txt.Height = Size * 0.05;
+			txt.Height = Size * App_Constants.TEXT_HEIGHT;
 			txt.Layer = Layer.Name;
 			entList.Add(txt);
 		}

@@ -92,7 +92,7 @@ namespace CountryKitTools.Utils
             }
             return pEntRes.Status == PromptStatus.OK;
         }
-		public bool DoubleNumber(out double num, string msg = "", double defaultValue = 20)
+		public bool DoubleNumber(out double num, string msg = "", double defaultValue = Resources.App_Constants.DEFAULT_GRID_SIZE)
 		{
             num = defaultValue;
             if (msg != string.Empty)

@@ -12,18 +12,18 @@ namespace CountryKitTools.Utils
     {
         public static bool IsValid(this string str, char[] charsNotSupported)
         {
-            bool isValidattern = true;
+            bool isValid = true;
 
             foreach (char c in str)
             {
                 if (charsNotSupported.Contains(c))
                 {
-                    isValidattern = false;
+                    isValid = false;
                     break;
                 }
             }
 
-            return isValidattern;
+            return isValid;
         }
 
         /// <summary>

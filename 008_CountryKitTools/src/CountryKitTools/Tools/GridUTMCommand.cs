@@ -20,28 +20,28 @@ namespace CountryKitTools.Tools
             if (!IsModelSpace())
             {
                 //Selecciona un viewport para dibujar una reticula de referencia
-                Picker pck2 = new Picker(Resources.Notices.SelViewPort, false);
+                Picker pckViewport = new Picker(Resources.Notices.SelViewPort, false);
                 Entity ent;
-                if (pck2.Entity(new Type[] { typeof(Viewport) }, out ent))
+                if (pckViewport.Entity(new Type[] { typeof(Viewport) }, out ent))
                 {
                     GEO.Point3d min, max, lmin, lmax;
                     min = ent.GeometricExtents.MinPoint;
                     max = ent.GeometricExtents.MaxPoint;
                     CalculateModelSpaceDiagonal(ent as Viewport, out lmin, out lmax);
                     double distViewport = min.DistanceTo(max);
-                    double distPaperSpace = lmin.DistanceTo(lmax);
-                    double viewportToPaperScale = distViewport / distPaperSpace;
+                    double distModelSpace = lmin.DistanceTo(lmax);
+                    double viewportToPaperScale = distViewport / distModelSpace;
                     double gridSpace;
                     double X, Y;
                     double markSize;
                     //Selecciona el espaciamiento de la reticula
-                    if (pck2.DoubleNumber(out gridSpace, Resources.Notices.SelGridSpace, Math.Round(Math.Abs(lmax.X - lmin.X) / 10)))
+                    if (pckViewport.DoubleNumber(out gridSpace, Resources.Notices.SelGridSpace, Math.Round(Math.Abs(lmax.X - lmin.X) / 10)))
                     {
-                        if (pck2.DoubleNumber(out X, Resources.Notices.InitCoordX, Math.Round(lmin.X / gridSpace) * gridSpace))
+                        if (pckViewport.DoubleNumber(out X, Resources.Notices.InitCoordX, Math.Round(lmin.X / gridSpace) * gridSpace))
                         {
-                            if (pck2.DoubleNumber(out Y, Resources.Notices.InitCoordY, Math.Round(lmin.Y / gridSpace) * gridSpace))
+                            if (pckViewport.DoubleNumber(out Y, Resources.Notices.InitCoordY, Math.Round(lmin.Y / gridSpace) * gridSpace))
                             {
-                                if (pck2.DoubleNumber(out markSize, Resources.Notices.MarkSize, gridSpace * .05 * viewportToPaperScale))
+                                if (pckViewport.DoubleNumber(out markSize, Resources.Notices.MarkSize, gridSpace * .05 * viewportToPaperScale))
                                 {
                                     //La reticula empieza en el primer nodo dentro del viewport
                                     X += Math.Max(0, Math.Ceiling((lmin.X - X) / gridSpace - 1e-9)) * gridSpace;

@@ -69,28 +69,28 @@ namespace CountryKitTools.Utils
         private void DrawAsPlus(double Mark_Size = 0)
         {
             //Obtiene los formatos usados para X y Y
-            string format1, format2;
-            GetFormat(out format1, out format2);
+            string formatY, formatX;
+            GetFormat(out formatY, out formatX);
             if (Mark_Size == 0)
             {
                 Mark_Size = App_Constants.GRID_SYMBOL_HEIGHT;
             }
             List<Entity> entList = new List<Entity>();
             //Dibuja los ejes vertices de la cuadricula
-            double val, val2;
+            double y, x;
             for (int i = 0; i <= RowCount; i++)
             {
-                val = Min.Y + (i * Size);
-                AddText(ref entList, string.Format(format1, val), new GEO.Point3d(Min.X, val, 0));
+                y = Min.Y + (i * Size);
+                AddText(ref entList, string.Format(formatY, y), new GEO.Point3d(Min.X, y, 0));
                 //Dibuja los ejes horizontales de la cuadricula
                 for (int j = 0; j <= ColumnCount; j++)
                 {
-                    val2 = Min.X + (j * Size);
-                    AddPlus(ref entList, new GEO.Point3d(val2, val, 0), Mark_Size);
+                    x = Min.X + (j * Size);
+                    AddPlus(ref entList, new GEO.Point3d(x, y, 0), Mark_Size);
                     //Dibuja la etiqueta de los ejes horizontales de la cuadricula              
                     if (i == 0)
                     {
-                        AddText(ref entList, string.Format(format2, val2), new GEO.Point3d(val2, Min.Y, 0), Math.PI / 2);
+                        AddText(ref entList, string.Format(formatX, x), new GEO.Point3d(x, Min.Y, 0), Math.PI / 2);
                     }
                 }
             }
@@ -99,30 +99,30 @@ namespace CountryKitTools.Utils
         public void DrawAsPlus(double startX, double startY,double delta, double Mark_Size = 0)
         {
             //Obtiene los formatos usados para X y Y
-            string format1, format2;
-            GetFormat(out format1, out format2);
+            string formatY, formatX;
+            GetFormat(out formatY, out formatX);
             if (Mark_Size == 0)
             {
                 Mark_Size = App_Constants.GRID_SYMBOL_HEIGHT;
             }
             List<Entity> entList = new List<Entity>();
             //Dibuja los ejes vertices de la cuadricula
-            double val, val2, vxp, vyp;
+            double y, x, vxp, vyp;
             for (int i = 0; i <= RowCount; i++)
             {
                 vyp = startY + (i * delta);
-                val = Min.Y + (i * Size);
-                AddText(ref entList, string.Format(format1, vyp), new GEO.Point3d(Min.X, val, 0));
+                y = Min.Y + (i * Size);
+                AddText(ref entList, string.Format(formatY, vyp), new GEO.Point3d(Min.X, y, 0));
                 //Dibuja los ejes horizontales de la cuadricula
                 for (int j = 0; j <= ColumnCount; j++)
                 {
                     vxp = startX + (j * delta);
-                    val2 = Min.X + (j * Size);
-                    AddPlus(ref entList, new GEO.Point3d(val2, val, 0), Mark_Size);
+                    x = Min.X + (j * Size);
+                    AddPlus(ref entList, new GEO.Point3d(x, y, 0), Mark_Size);
                     //Dibuja la etiqueta de los ejes horizontales de la cuadricula              
                     if (i == 0)
                     {
-                        AddText(ref entList, string.Format(format2, vxp), new GEO.Point3d(val2, Min.Y, 0), Math.PI / 2);
+                        AddText(ref entList, string.Format(formatX, vxp), new GEO.Point3d(x, Min.Y, 0), Math.PI / 2);
                     }
                 }
             }
@@ -131,28 +131,28 @@ namespace CountryKitTools.Utils
         private void DrawAsCross(double Mark_Size = 0)
         {
             //Obtiene los formatos usados para X y Y
-            string format1, format2;
-            GetFormat(out format1, out format2);
+            string formatY, formatX;
+            GetFormat(out formatY, out formatX);
             if (Mark_Size == 0)
             {
                 Mark_Size = App_Constants.GRID_SYMBOL_HEIGHT;
             }
             List<Entity> entList = new List<Entity>();
             //Dibuja los ejes vertices de la cuadricula
-            double val, val2;
+            double y, x;
             for (int i = 0; i <= RowCount; i++)
             {
-                val = Min.Y + (i * Size);
-                AddText(ref entList, string.Format(format1, val), new GEO.Point3d(Min.X, val, 0));
+                y = Min.Y + (i * Size);
+                AddText(ref entList, string.Format(formatY, y), new GEO.Point3d(Min.X, y, 0));
                 //Dibuja los ejes horizontales de la cuadricula
                 for (int j = 0; j <= ColumnCount; j++)
                 {
-                    val2 = Min.X + (j * Size);
-                    AddCross(ref entList, new GEO.Point3d(val2, val, 0), Mark_Size);
+                    x = Min.X + (j * Size);
+                    AddCross(ref entList, new GEO.Point3d(x, y, 0), Mark_Size);
                     //Dibuja la etiqueta de los ejes horizontales de la cuadricula              
                     if (i == 0)
                     {
-                        AddText(ref entList, string.Format(format2, val2), new GEO.Point3d(val2, Min.Y, 0), Math.PI / 2);
+                        AddText(ref entList, string.Format(formatX, x), new GEO.Point3d(x, Min.Y, 0), Math.PI / 2);
                     }
                 }
             }
@@ -161,24 +161,24 @@ namespace CountryKitTools.Utils
 
         private void DrawAsPoints()
         {
-            string format1, format2;
-            GetFormat(out format1, out format2);
+            string formatY, formatX;
+            GetFormat(out formatY, out formatX);
             List<Entity> entList = new List<Entity>();
-            double val, val2;
+            double y, x;
             for (int i = 0; i <= RowCount; i++)
             {
-                val = Min.Y + (i * Size);  
-                AddText(ref entList, string.Format(format1, val), new GEO.Point3d(Min.X, val, 0));
+                y = Min.Y + (i * Size);  
+                AddText(ref entList, string.Format(formatY, y), new GEO.Point3d(Min.X, y, 0));
                 for (int j = 0; j <= ColumnCount; j++)
                 {
-                    val2 = Min.X + (j * Size);
-                    DBPoint ptRef = new DBPoint(new GEO.Point3d(val2, val, 0));
+                    x = Min.X + (j * Size);
+                    DBPoint ptRef = new DBPoint(new GEO.Point3d(x, y, 0));
                     ptRef.Layer = Layer.Name;
                     entList.Add(ptRef);
                     //Dibuja la etiqueta de los ejes horizontales de la cuadricula              
                     if (i == 0)
                     {
-                        AddText(ref entList, string.Format(format2, val2), new GEO.Point3d(val2, Min.Y, 0), Math.PI / 2);
+                        AddText(ref entList, string.Format(formatX, x), new GEO.Point3d(x, Min.Y, 0), Math.PI / 2);
                     }
                 }
             }
@@ -189,17 +189,17 @@ namespace CountryKitTools.Utils
         /// </summary>
         private void DrawAsLines()
         {
-            string format1, format2;
-            GetFormat(out format1, out format2);
+            string formatY, formatX;
+            GetFormat(out formatY, out formatX);
             List<Entity> entList = new List<Entity>();
             //Dibuja los ejes verticales de la cuadricula
             Line baseLine;
-            double val1 = 0, val2 = 0;
+            double y = 0, x = 0;
             for (int i = 0; i <= RowCount; i++)
             {
-                val1 = Min.Y + (i * Size);
-                AddText(ref entList, string.Format(format1, val1), new GEO.Point3d(Min.X, val1, 0));
-                baseLine = new Line(new GEO.Point3d(Min.X, val1, 0), new GEO.Point3d(Max.X, val1, 0));
+                y = Min.Y + (i * Size);
+                AddText(ref entList, string.Format(formatY, y), new GEO.Point3d(Min.X, y, 0));
+                baseLine = new Line(new GEO.Point3d(Min.X, y, 0), new GEO.Point3d(Max.X, y, 0));
                 baseLine.Layer = Layer.Name;
                 entList.Add(baseLine);
             }
@@ -207,31 +207,31 @@ namespace CountryKitTools.Utils
             //Dibuja los ejes horizontales de la cuadricula
             for (int j = 0; j <= ColumnCount; j++)
             {
-                val2 = Min.X + (j * Size);
+                x = Min.X + (j * Size);
                 //Dibuja la etiqueta de los ejes horizontales de la cuadricula
-                AddText(ref entList, string.Format(format2, val2), new GEO.Point3d(val2, Min.Y, 0), Math.PI / 2);
+                AddText(ref entList, string.Format(formatX, x), new GEO.Point3d(x, Min.Y, 0), Math.PI / 2);
                 //Dibuja los ejes horizontales de la cuadricula
-                baseLine = new Line(new GEO.Point3d(val2, Min.Y, 0), new GEO.Point3d(val2, Max.Y, 0));
+                baseLine = new Line(new GEO.Point3d(x, Min.Y, 0), new GEO.Point3d(x, Max.Y, 0));
                 baseLine.Layer = Layer.Name;
                 entList.Add(baseLine);
             }
             Drawer.Entity(entList.ToArray());
         }
 
-        private void GetFormat(out string format1, out string format2)
+        private void GetFormat(out string formatY, out string formatX)
         {
             //Dependiendo de la opcion de UseXY asigna los indicadores de Mat1 y Formato2 a N y E si es falso o Y y X si es cierto
             if (UseXY)
             {
                 //Usa Coordenadas XY
-                format1 = App_Constants.Y_AXIS_FORMAT;
-                format2 = App_Constants.X_AXIS_FORMAT;
+                formatY = App_Constants.Y_AXIS_FORMAT;
+                formatX = App_Constants.X_AXIS_FORMAT;
             }
             else
             {
                 //Usa Coordenadas NE
-                format1 = App_Constants.N_AXIS_FORMAT;
-                format2 = App_Constants.E_AXIS_FORMAT;
+                formatY = App_Constants.N_AXIS_FORMAT;
+                formatX = App_Constants.E_AXIS_FORMAT;
             }
         }
 

@@ -79,10 +79,10 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
         {
             if (arc.IsGreaterThan180())
             {
-                var p = new Line2d(arc.PassThroughPoint1,
+                var passThroughTangent = new Line2d(arc.PassThroughPoint1,
                                    (arc.PassThroughPoint1 - arc.CenterPoint).GetPerpendicularVector());
-                var pi1 = arc.GetStartTangent().IntersectWith(p)[0];
-                var pi2 = arc.GetEndTangent().IntersectWith(p)[0];
+                var pi1 = arc.GetStartTangent().IntersectWith(passThroughTangent)[0];
+                var pi2 = arc.GetEndTangent().IntersectWith(passThroughTangent)[0];
 
                 return new[]
                        {

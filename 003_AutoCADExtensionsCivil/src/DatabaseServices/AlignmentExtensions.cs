@@ -148,7 +148,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
 
 
         public static IEnumerable<AlignmentSubEntity> GetSubEntities(this Alignment alignment) =>
-            LookupSubEntities(alignment).SelectMany(subEntity => subEntity);
+            LookupSubEntities(alignment).SelectMany(subEntities => subEntities);
 
         public static IEnumerable<IGrouping<AlignmentEntity, AlignmentSubEntity>> LookupSubEntities(this Alignment alignment) =>
             alignment.Entities.SelectMany(e =>

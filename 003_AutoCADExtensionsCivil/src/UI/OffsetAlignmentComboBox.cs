@@ -21,14 +21,14 @@ namespace AutoCAD.Extensions.Civil.UI
 
         private static void BaseAlignmentIdChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            if (d is OffsetAlignmentComboBox o)
+            if (d is OffsetAlignmentComboBox comboBox)
             {
-                if (e.NewValue is ObjectId<Alignment> v)
+                if (e.NewValue is ObjectId<Alignment> baseAlignmentId)
                 {
-                    o.SelectOffsetAlignment.BaseAlignmentId = v;
-                    if (o.IsInitialized)
+                    comboBox.SelectOffsetAlignment.BaseAlignmentId = baseAlignmentId;
+                    if (comboBox.IsInitialized)
                     {
-                        o.updateItemsSource();
+                        comboBox.updateItemsSource();
                     }
 
                 }
@@ -46,14 +46,14 @@ namespace AutoCAD.Extensions.Civil.UI
                 new PropertyMetadata(OnlyDynamicUpdateChanged));
         private static void OnlyDynamicUpdateChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            if (d is OffsetAlignmentComboBox o)
+            if (d is OffsetAlignmentComboBox comboBox)
             {
-                if (e.NewValue is bool v)
+                if (e.NewValue is bool onlyDynamicUpdate)
                 {
-                    o.SelectOffsetAlignment.OnlyDynamicUpdate = v;
-                    if (o.IsInitialized)
+                    comboBox.SelectOffsetAlignment.OnlyDynamicUpdate = onlyDynamicUpdate;
+                    if (comboBox.IsInitialized)
                     {
-                        o.updateItemsSource();
+                        comboBox.updateItemsSource();
                     }
 
                 }

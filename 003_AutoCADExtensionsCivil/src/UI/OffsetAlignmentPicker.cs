@@ -31,14 +31,14 @@ namespace AutoCAD.Extensions.Civil.UI
         {
             base.OnApplyTemplate();
 
-            if (GetTemplateChild("Part_PickOffsetAlignment") is Button b_PickOffsetAlignment)
+            if (GetTemplateChild("Part_PickOffsetAlignment") is Button pickButton)
             {
-                b_PickOffsetAlignment.Click += (s, e) =>
+                pickButton.Click += (s, e) =>
                 {
-                    var resultAligmnemt = BaseAlignmentId.PickOffsetAlignment(PickMessage, OnlyDynamicUpdate);
-                    if (resultAligmnemt.Status is PromptStatus.OK)
+                    var alignmentResult = BaseAlignmentId.PickOffsetAlignment(PickMessage, OnlyDynamicUpdate);
+                    if (alignmentResult.Status is PromptStatus.OK)
                     {
-                        SelectedItem = resultAligmnemt.PickedEntity;
+                        SelectedItem = alignmentResult.PickedEntity;
                     }
                 };
             }

@@ -31,10 +31,10 @@ namespace AutoCAD.Extensions.Civil.UI
             {
                 pickButton.Click += (s, e) =>
                 {
-                    var ps = AlignmentId.PickProfile(PickMessage);
-                    if (ps.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
+                    var profileResult = AlignmentId.PickProfile(PickMessage);
+                    if (profileResult.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
                     {
-                        SelectedItem = ps.PickedEntity;
+                        SelectedItem = profileResult.PickedEntity;
                     }
                 };
             }

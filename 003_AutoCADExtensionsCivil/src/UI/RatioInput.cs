@@ -31,9 +31,9 @@ namespace AutoCAD.Extensions.Civil.UI
             if (text.Contains(":"))
             {
                 var strings = text.Split(':');
-                if (double.TryParse(strings[0], out var d1)
-                    && double.TryParse(strings[1], out var d2))
-                    return d1 / d2;
+                if (double.TryParse(strings[0], out var numerator)
+                    && double.TryParse(strings[1], out var denominator))
+                    return numerator / denominator;
             }
             else
             {

@@ -14,9 +14,9 @@ namespace AutoCAD.Extensions.Civil.UI
             {
                 TransactionHelper.Wrap((ta) =>
                 {
-                    using (var o = pointDescriptionKeyId.GetObject(ta))
+                    using (var pointDescriptionKey = pointDescriptionKeyId.GetObject(ta))
                     {
-                        PointDescriptionKeyName = o.DisplayName;
+                        PointDescriptionKeyName = pointDescriptionKey.DisplayName;
                     }
                 }, false, false);
 

@@ -14,9 +14,9 @@ namespace AutoCAD.Extensions.Civil.UI
             {
                 TransactionHelper.Wrap((ta) =>
                 {
-                    using (var o = pointGroupId.GetObject(ta))
+                    using (var pointGroup = pointGroupId.GetObject(ta))
                     {
-                        PointGroupName = o.Name;
+                        PointGroupName = pointGroup.Name;
                     }
                 }, false, false);
 

@@ -14,9 +14,9 @@ namespace AutoCAD.Extensions.Civil.UI
             {
                 TransactionHelper.Wrap((ta) =>
                 {
-                    using (var o = profileId.GetObject(ta))
+                    using (var profile = profileId.GetObject(ta))
                     {
-                        ProfileName = o.Name;
+                        ProfileName = profile.Name;
                     }
                 }, false, false);
 

@@ -17,9 +17,9 @@ namespace AutoCAD.Extensions.Civil.UI
             {
                 TransactionHelper.Wrap(ta =>
                 {
-                    using (var s = surfaceId.GetObject(ta, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead))
+                    using (var surface = surfaceId.GetObject(ta, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead))
                     {
-                        SurfaceName = s.Name;
+                        SurfaceName = surface.Name;
                     }
                 }, false, false);
             }

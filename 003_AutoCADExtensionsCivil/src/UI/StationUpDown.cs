@@ -35,16 +35,16 @@ namespace AutoCAD.Extensions.Civil.UI
         {
             if (d is StationUpDown updown)
             {
-                if (e.NewValue is ObjectId<Alignment> aId)
+                if (e.NewValue is ObjectId<Alignment> alignmentId)
                 {
-                    if (!aId.IsNull)
+                    if (!alignmentId.IsNull)
                     {
                         TransactionHelper.Wrap(ta =>
                         {
-                            using (var a = aId.GetObject(ta, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead))
+                            using (var alignment = alignmentId.GetObject(ta, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead))
                             {
-                                updown.Minimum = (Station)a.StartingStation;
-                                updown.Maximum = (Station)a.EndingStation;
+                                updown.Minimum = (Station)alignment.StartingStation;
+                                updown.Maximum = (Station)alignment.EndingStation;
                             }
                         }, false, false);
                         updown.CoerceValueMinMax();
@@ -75,10 +75,10 @@ namespace AutoCAD.Extensions.Civil.UI
                     {
                         TransactionHelper.Wrap(ta =>
                         {
-                            using (var a = profileId.GetObject(ta, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead))
+                            using (var profile = profileId.GetObject(ta, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead))
                             {
-                                updown.Minimum = (Station)a.StartingStation;
-                                updown.Maximum = (Station)a.EndingStation;
+                                updown.Minimum = (Station)profile.StartingStation;
+                                updown.Maximum = (Station)profile.EndingStation;
                             }
                         }, false, false);
                         updown.CoerceValueMinMax();

@@ -31,10 +31,10 @@ namespace AutoCAD.Extensions.Civil.UI
             {
                 pickButton.Click += (s, e) =>
                 {
-                    var ss = SurfaceExtensions.PickSurface(PickMessage, AllowedTypes);
-                    if (ss.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
+                    var surfaceResult = SurfaceExtensions.PickSurface(PickMessage, AllowedTypes);
+                    if (surfaceResult.Status == Autodesk.AutoCAD.EditorInput.PromptStatus.OK)
                     {
-                        SelectedItem = ss.PickedEntity;
+                        SelectedItem = surfaceResult.PickedEntity;
                     }
                 };
             }

@@ -35,11 +35,11 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                         {
                             try
                             {
-                                if(((BaseBaseline)baseLine).AlignmentId != ObjectId.Null)
+                                if(baseLine.AlignmentId != ObjectId.Null)
                                 {
-                                    if(((Alignment)((BaseBaseline)baseLine).AlignmentId.GetObject(OpenMode.ForRead)).AlignmentType.IsAllowed(allowedTypes))
+                                    if(((Alignment)baseLine.AlignmentId.GetObject(OpenMode.ForRead)).AlignmentType.IsAllowed(allowedTypes))
                                     {
-                                        alignmentIdCollection.Add((ObjectId<Alignment>)((BaseBaseline)baseLine).AlignmentId);
+                                        alignmentIdCollection.Add((ObjectId<Alignment>)baseLine.AlignmentId);
                                     }
                                 }
                             }
@@ -94,7 +94,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                     var corridor = (Corridor)ta.GetObject(corridorId, OpenMode.ForRead);
                     foreach(Baseline baseline in corridor.Baselines)
                     {
-                        if(((BaseBaseline)baseline).AlignmentId == alignmentId.OId)
+                        if(baseline.AlignmentId == alignmentId.OId)
                         {
                             return new ObjectId<Corridor>(corridorId); 
                         }
@@ -190,7 +190,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                             return new[]
                             {
                                 (e, (AlignmentSubEntity)ts.Tangent),
-                                (e, (AlignmentSubEntity)ts.SpiralOut),
+                                (e, ts.SpiralOut),
                             };
                         }
                     case AlignmentEntityType.SpiralCurve:
@@ -208,7 +208,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                             return new[]
                             {
                                 (e, (AlignmentSubEntity)ase.Arc),
-                                (e, (AlignmentSubEntity)ase.SpiralOut),
+                                (e, ase.SpiralOut),
                             };
                         }
                     case AlignmentEntityType.SpiralSpiralCurveSpiralSpiral:
@@ -217,10 +217,10 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                             return new[]
                             {
                                 (e, (AlignmentSubEntity)ase.Spiral1),
-                                (e, (AlignmentSubEntity)ase.Spiral2),
-                                (e, (AlignmentSubEntity)ase.Arc),
-                                (e, (AlignmentSubEntity)ase.Spiral3),
-                                (e, (AlignmentSubEntity)ase.Spiral4),
+                                (e, ase.Spiral2),
+                                (e, ase.Arc),
+                                (e, ase.Spiral3),
+                                (e, ase.Spiral4),
                             };
                         }
                     case AlignmentEntityType.SpiralCurveSpiralCurveSpiral:
@@ -229,10 +229,10 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                             return new[]
                             {
                                 (e, (AlignmentSubEntity)sc.Spiral1),
-                                (e, (AlignmentSubEntity)sc.Arc1),
-                                (e, (AlignmentSubEntity)sc.Spiral2),
-                                (e, (AlignmentSubEntity)sc.Arc2),
-                                (e, (AlignmentSubEntity)sc.Spiral3),
+                                (e, sc.Arc1),
+                                (e, sc.Spiral2),
+                                (e, sc.Arc2),
+                                (e, sc.Spiral3),
                             };
                         }
                     case AlignmentEntityType.SpiralCurveSpiralSpiralCurveSpiral:
@@ -241,11 +241,11 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                             return new[]
                             {
                                 (e, (AlignmentSubEntity)sc.Spiral1),
-                                (e, (AlignmentSubEntity)sc.Arc1),
-                                (e, (AlignmentSubEntity)sc.Spiral2),
-                                (e, (AlignmentSubEntity)sc.Spiral3),
-                                (e, (AlignmentSubEntity)sc.Arc2),
-                                (e, (AlignmentSubEntity)sc.Spiral4),
+                                (e, sc.Arc1),
+                                (e, sc.Spiral2),
+                                (e, sc.Spiral3),
+                                (e, sc.Arc2),
+                                (e, sc.Spiral4),
                             };
                         }
                     case AlignmentEntityType.SpiralSpiral:
@@ -255,7 +255,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                                 return new[]
                                 {
                                     (e, (AlignmentSubEntity)sts.SpiralIn),
-                                    (e, (AlignmentSubEntity)sts.SpiralOut),
+                                    (e, sts.SpiralOut),
                                 };
                             }
                             else if(e is AlignmentSCS scs)
@@ -263,7 +263,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                                 return new[]
                                 {
                                     (e, (AlignmentSubEntity)scs.SpiralIn),
-                                    (e, (AlignmentSubEntity)scs.SpiralOut),
+                                    (e, scs.SpiralOut),
                                 };
                             }
                             else
@@ -277,8 +277,8 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                             return new[]
                             {
                                 (e, (AlignmentSubEntity)sssc.Spiral1),
-                                (e, (AlignmentSubEntity)sssc.Spiral2),
-                                (e, (AlignmentSubEntity)sssc.Arc)
+                                (e, sssc.Spiral2),
+                                (e, sssc.Arc)
                             };
                         }
                     case AlignmentEntityType.SpiralCurveSpiralSpiral:
@@ -291,8 +291,8 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                             return new[]
                             {
                                 (e, (AlignmentSubEntity)ctc.Arc1),
-                                (e, (AlignmentSubEntity)ctc.Tangent),
-                                (e, (AlignmentSubEntity)ctc.Arc2),
+                                (e, ctc.Tangent),
+                                (e, ctc.Arc2),
                             };
                         }
                     case AlignmentEntityType.CurveReverseCurve:
@@ -515,7 +515,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
 
             public void Update(Point3d mousePoint)
             {
-                StationPoint = ((Curve)_alignment).GetClosestPointTo(mousePoint, false);
+                StationPoint = _alignment.GetClosestPointTo(mousePoint, false);
                 OffsetPoint = mousePoint;
             }
             public void Update(Distance offset) => 

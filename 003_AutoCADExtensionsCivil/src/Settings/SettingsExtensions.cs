@@ -45,7 +45,7 @@ namespace AutoCAD.Extensions.Civil.Settings
         /// <remarks>Only decimal precision is used from settings due to NumberFormatInfo limitations</remarks>
         public static NumberFormatInfo GetNumberFormatInfo(this SettingsAngle angleSettings, NumberFormatInfo format)
         {
-            format.NumberDecimalDigits = ((SettingsUnitlessNumber)angleSettings).Precision.Value;
+            format.NumberDecimalDigits = angleSettings.Precision.Value;
             return format;
         }
 
@@ -70,7 +70,7 @@ namespace AutoCAD.Extensions.Civil.Settings
         /// <remarks>Only decimal precision is used from settings due to NumberFormatInfo limitations</remarks>
         public static NumberFormatInfo GetNumberFormatInfo(this SettingsDistance distanceSettings, NumberFormatInfo format)
         {
-            format.NumberDecimalDigits = ((SettingsUnitlessNumber)distanceSettings).Precision.Value;
+            format.NumberDecimalDigits = distanceSettings.Precision.Value;
             format.NumberNegativePattern = distanceSettings.Sign.Value.GetNumberNegativePattern();
             return format;
         }
@@ -95,7 +95,7 @@ namespace AutoCAD.Extensions.Civil.Settings
         /// <remarks>Only decimal precision is used from settings due to NumberFormatInfo limitations</remarks>
         public static NumberFormatInfo GetNumberFormatInfo(this SettingsGrade gradeSettings, NumberFormatInfo format)
         {
-            format.NumberDecimalDigits = ((SettingsUnitlessNumber)gradeSettings).Precision.Value;
+            format.NumberDecimalDigits = gradeSettings.Precision.Value;
             format.NumberNegativePattern = gradeSettings.Sign.Value.GetNumberNegativePattern();
             return format;
         }
@@ -120,7 +120,7 @@ namespace AutoCAD.Extensions.Civil.Settings
         /// <remarks>Only decimal precision and simple group delimiter are used from settings due to NumberFormatInfo limitations</remarks>
         public static NumberFormatInfo GetNumberFormatInfo(this SettingsStation stationSettings, NumberFormatInfo format)
         {
-            format.NumberDecimalDigits = ((SettingsUnitlessNumber)stationSettings).Precision.Value;
+            format.NumberDecimalDigits = stationSettings.Precision.Value;
             format.NumberDecimalSeparator = ".";
             format.NumberGroupSeparator = stationSettings.StationDelimiterCharacter.Value.GetChar();
             format.NumberGroupSizes = new int[] { 3, 0 };

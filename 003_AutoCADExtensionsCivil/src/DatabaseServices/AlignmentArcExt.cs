@@ -61,17 +61,14 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
 
         public static bool IsGreaterThan180(this AlignmentArc arc)
         {
-            bool r;
             try
             {
-                r = arc.GreaterThan180;
+                return arc.GreaterThan180;
             }
             catch (InvalidOperationException)
             {
-                r = arc.Length / arc.Radius > Math.PI;
+                return arc.Length / arc.Radius > Math.PI;
             }
-
-            return r;
         }
 
 

@@ -76,9 +76,7 @@ namespace AutoCAD.Extensions.Civil.DatabaseServices
                 return string.Empty;
 
             var numberFormat = Settings.GetNumberFormatInfo((NumberFormatInfo)NumberFormatInfo.GetInstance(formatProvider).Clone());
-            string r = Value.ToString(format, numberFormat) + (addUnit ? " " + UnitSymbol : "");
-
-            return r;
+            return Value.ToString(format, numberFormat) + (addUnit ? " " + UnitSymbol : "");
         }
 
         /// <summary>

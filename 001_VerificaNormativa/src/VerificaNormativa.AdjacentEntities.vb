@@ -53,7 +53,7 @@ Partial Public Class VerificaNormativa
                 Case AlignmentEntityType.Arc
                     ' A plain Arc or Line always falls to Case Else in NextEntityIsASpiral and
                     ' gets 0, so these branches always report.
-                    If (NextEntityIsASpiral(nextEntity) < 1) Then
+                    If (NextEntityIsASpiral(nextEntity) < TrovataSpirale) Then
                         If (EntityType = AlignmentEntityType.Line) Then
                             message = msg_default
                         Else
@@ -64,7 +64,7 @@ Partial Public Class VerificaNormativa
                         Return True
                     End If
                 Case AlignmentEntityType.Line
-                    If (NextEntityIsASpiral(nextEntity) < 1) Then
+                    If (NextEntityIsASpiral(nextEntity) < TrovataSpirale) Then
                         If (EntityType = AlignmentEntityType.Line) Then
                             message = msg_default
                         Else
@@ -80,7 +80,7 @@ Partial Public Class VerificaNormativa
                 Case Else
                     ' A -1 result for an unsupported type is reported the same way as a missing
                     ' spiral.
-                    If (NextEntityIsASpiral(nextEntity) < 1) Then
+                    If (NextEntityIsASpiral(nextEntity) < TrovataSpirale) Then
                         message = "Segmento no seguido por una curva de radio variable" & _
                     " (" & DecodeEntityType(EntityType) & "-> " & DecodeEntityType(nextEntityType) & ")"
                     Else
@@ -159,11 +159,11 @@ Partial Public Class VerificaNormativa
     Private Function NextEntityIsASpiral(ByVal Entity As AlignmentEntity) As Integer
         Select Case Entity.EntityType
             Case AlignmentEntityType.Spiral
-                Return 1
+                Return TrovataSpirale
             Case AlignmentEntityType.SpiralSpiral
-                Return 1
+                Return TrovataSpirale
             Case AlignmentEntityType.SpiralSpiralCurveSpiralSpiral, AlignmentEntityType.SpiralSpiralCurve
-                Return 1
+                Return TrovataSpirale
             Case AlignmentEntityType.SpiralLineSpiral, AlignmentEntityType.SpiralLine
                 'verificare che spiralin NON sia undefined
                 Try
@@ -171,28 +171,28 @@ Partial Public Class VerificaNormativa
                     ' AlignmentSCS. If it fails, the entity is logged and treated as unsupported.
                     Dim mysc As Object = Entity
                     Dim SpiralIn As Autodesk.Civil.DatabaseServices.AlignmentSubEntitySpiral = mysc.SpiralIn
-                    Return 1
+                    Return TrovataSpirale
                 Catch ex As System.Exception
                     ScriviMsgRigaComando("Entidad ID=" & Entity.EntityId & " es un tipo no soportado")
-                    Return -1
+                    Return NonSoCosaHoTrovato
                 End Try
             Case AlignmentEntityType.SpiralCurveSpiral, AlignmentEntityType.SpiralCurve
                 'verificare che spiralin NON sia undefined
                 Try
                     Dim mysc As Autodesk.Civil.DatabaseServices.AlignmentSCS = Entity
                     Dim SpiralIn As Autodesk.Civil.DatabaseServices.AlignmentSubEntitySpiral = mysc.SpiralIn
-                    Return 1
+                    Return TrovataSpirale
                 Catch ex As System.Exception
                     ScriviMsgRigaComando("Entidad ID=" & Entity.EntityId & " es un tipo no soportado")
-                    Return -1
+                    Return NonSoCosaHoTrovato
                 End Try
 
             ' These compound types are always reported as unsupported and never checked.
             Case AlignmentEntityType.SpiralCurveSpiralCurveSpiral, AlignmentEntityType.SpiralCurveSpiralSpiralCurveSpiral
                 ScriviMsgRigaComando("Entidad ID=" & Entity.EntityId & " es un tipo no soportado")
-                Return -1
+                Return NonSoCosaHoTrovato
             Case Else
-                Return 0
+                Return NonTrovataSpirale
         End Select
     End Function
 

@@ -120,11 +120,11 @@ Partial Public Class VerificaNormativa
         IconaNodo(NodoCorrente, "WARNING")
         Dim subnode As TreeNode
         Select Case tiponodo
-            Case 5
+            Case N_Rettilineo_Connesso_direttamente_a_Curva
                 subnode = NodoCorrente.Nodes.Add("Segmento recto conectado directamente a una curva circular sin transición de radio variable")
-            Case 1
+            Case N_Rettilineo_No_Curva_Prec
                 subnode = NodoCorrente.Nodes.Add("No se puede obtener el radio de la curva anterior")
-            Case 2
+            Case N_Rettilineo_No_Curva_Succ
                 subnode = NodoCorrente.Nodes.Add("No se puede obtener el radio de la curva siguiente")
             Case Else
                 subnode = NodoCorrente.Nodes.Add("ERROR no especificado (AgregarNodoERROR)")
@@ -155,8 +155,8 @@ Partial Public Class VerificaNormativa
             Try
                 ' Absolute values, so only the size of the slope change between the two ends
                 ' matters, not its side.
-                Dim j1 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(StartStation, CType(257, SuperelevationCrossSegmentType), False))
-                Dim j2 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(EndStation, CType(257, SuperelevationCrossSegmentType), False))
+                Dim j1 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(StartStation, SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY, False))
+                Dim j2 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(EndStation, SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY, False))
                 ' The allowed rate falls as speed rises: 72 km/h gives j = 0.7.
                 Dim j As Double = 50.4 / speed
                 ' The smaller end radius gives the stricter limit.
@@ -236,8 +236,8 @@ Partial Public Class VerificaNormativa
         Using db.TransactionManager.TopTransaction
 
             Try
-                Dim j1 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(StartStation, CType(257, SuperelevationCrossSegmentType), False))
-                Dim j2 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(EndStation, CType(257, SuperelevationCrossSegmentType), False))
+                Dim j1 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(StartStation, SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY, False))
+                Dim j2 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(EndStation, SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY, False))
                 Dim j As Double = 50.4 / speed
                 Dim R As Double = Rin
                 If Rout < Rin Then
@@ -304,8 +304,8 @@ Partial Public Class VerificaNormativa
 
             Try
 
-                Dim rc1 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(StartStation, CType(257, SuperelevationCrossSegmentType), False))
-                Dim rc2 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(EndStation, CType(257, SuperelevationCrossSegmentType), False))
+                Dim rc1 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(StartStation, SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY, False))
+                Dim rc2 = Math.Abs(m_Alignment.GetCrossSlopeAtStation(EndStation, SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY, False))
 
                 Dim Ln As Double = 0.0
                 ' The lane width is cached in m_LargCorsia. While it is 0, each call tries

@@ -398,7 +398,7 @@ Partial Public Class VerificaNormativa
                                     IconaNodo(myNodonodo, "OK")
 
                                     Dim Angolo_successivo As Object
-                                    Angolo_successivo = Check_Adjacent_Entity(i, m_Alignment.Entities, 1, myNodonodo, file)
+                                    Angolo_successivo = Check_Adjacent_Entity(i, m_Alignment.Entities, Entita_Succ, myNodonodo, file)
 
                                     myNodonodo = myNodonodo.Nodes.Add("Longitud minima recta")
 
@@ -505,11 +505,11 @@ Partial Public Class VerificaNormativa
                                                         R1 = ar2.Radius
                                                     Else
                                                         file.WriteLine("**NO** > No es posible obtener el radio de la curva anterior (Código 001)")
-                                                        AggiungiNodoERROR(1, myNodonodo)
+                                                        AggiungiNodoERROR(N_Rettilineo_No_Curva_Prec, myNodonodo)
                                                     End If
                                                 Else
                                                     file.WriteLine("**NO** > No es posible obtener el radio de la curva anterior (Código 002)")
-                                                    AggiungiNodoERROR(1, myNodonodo)
+                                                    AggiungiNodoERROR(N_Rettilineo_No_Curva_Prec, myNodonodo)
                                                 End If
                                             End If
 
@@ -541,11 +541,11 @@ Partial Public Class VerificaNormativa
                                                         R2 = ar2.Radius
                                                     Else
                                                         file.WriteLine("**NO** > No es posible obtener el radio de la cuva siguiente (Código 003)")
-                                                        AggiungiNodoERROR(2, myNodonodo)
+                                                        AggiungiNodoERROR(N_Rettilineo_No_Curva_Succ, myNodonodo)
                                                     End If
                                                 Else
                                                     file.WriteLine("**NO** > No es posible obtener el radio de la cuva siguiente (Código 004)")
-                                                    AggiungiNodoERROR(2, myNodonodo)
+                                                    AggiungiNodoERROR(N_Rettilineo_No_Curva_Succ, myNodonodo)
                                                 End If
                                             End If
                                         Else
@@ -680,7 +680,7 @@ Partial Public Class VerificaNormativa
                                     ' A plain arc passes an empty suffix, while arcs inside spiral
                                     ' groups pass "." and their position.
                                     Verifica_Allargamento(i, "", Arco.Radius, myNodonodo, file)
-                                    Check_Adjacent_Entity(i, m_Alignment.Entities, 1, myNodonodo, file)
+                                    Check_Adjacent_Entity(i, m_Alignment.Entities, Entita_Succ, myNodonodo, file)
 
                                     myNodonodo = myNodonodo.Nodes.Add("Desarrollo mínimo de la curva")
                                     ' The minimum arc length is the distance covered in 2.5 s at

@@ -340,7 +340,7 @@ Partial Public Class VerificaNormativa
                             IconaNodo(myNode, "OK")
 
                             ' attenzione: questo controllo deve essere fatto su TUTTI i segmenti...
-                            Dim adjEntity As Object = Check_Adjacent_Entity(movSegmento, m_Alignment.Entities, 1, myNode, myWriter)
+                            Dim adjEntity As Object = Check_Adjacent_Entity(movSegmento, m_Alignment.Entities, Entita_Succ, myNode, myWriter)
                             myNode = myNode.Nodes.Add("Longitud mínima de la recta")
                             ' (controllo) lunghezza minima del rettifilo
                             If (velRettifilo >= 40 And velRettifilo <= 140) Then
@@ -418,11 +418,11 @@ Partial Public Class VerificaNormativa
                                                 prevArcRadius = prevArc.Radius
                                             Else
                                                 myWriter.WriteLine("**NO** > No puedo obtener el radio de la curva anterior (Código 001)")
-                                                AggiungiNodoERROR(1, myNode)
+                                                AggiungiNodoERROR(N_Rettilineo_No_Curva_Prec, myNode)
                                             End If
                                         Else
                                             myWriter.WriteLine("**NO** > No puedo obtener el radio de la curva anterior (Código 002)")
-                                            AggiungiNodoERROR(1, myNode)
+                                            AggiungiNodoERROR(N_Rettilineo_No_Curva_Prec, myNode)
                                         End If
                                     End If
                                 Else
@@ -447,11 +447,11 @@ Partial Public Class VerificaNormativa
                                                 nextArcRadius = nextArc.Radius
                                             Else
                                                 myWriter.WriteLine("**NO** > No puedo obtener el radio de la curva siguiente (Código 003)")
-                                                AggiungiNodoERROR(2, myNode)
+                                                AggiungiNodoERROR(N_Rettilineo_No_Curva_Succ, myNode)
                                             End If
                                         Else
                                             myWriter.WriteLine("**NO** > No puedo obtener el radio de la curva siguiente (Código 004)")
-                                            AggiungiNodoERROR(2, myNode)
+                                            AggiungiNodoERROR(N_Rettilineo_No_Curva_Succ, myNode)
                                         End If
                                     End If
                                 Else
@@ -576,7 +576,7 @@ Partial Public Class VerificaNormativa
                             Verifica_Allargamento(movSegmento, "", currentArc.Radius, myNode, myWriter)
 
                             ' attenzione: questo controllo deve essere fatto su TUTTI i segmenti...
-                            Check_Adjacent_Entity(movSegmento, m_Alignment.Entities, 1, myNode, myWriter)
+                            Check_Adjacent_Entity(movSegmento, m_Alignment.Entities, Entita_Succ, myNode, myWriter)
 
                             myNode = myNode.Nodes.Add("Desarrollo mínimo de la curva")
                             ' (controllo) lunghezza minima della curva circolare

@@ -53,13 +53,7 @@ Public Class FormMostraRisultatiAnalisi
         Dim _RTFName As String = RTFName
         If InStr(RTFName.ToLower, ".rtf") <= 0 Then _RTFName = _RTFName & ".rtf"
         Dim path As String = VerificaNormativa.AssemblyName() & _RTFName
-        Dim Stream As Stream = currentAssembly.GetManifestResourceStream(path)
-
-        If Stream Is Nothing Then
-            Return Nothing
-        Else
-            Return Stream
-        End If
+        Return currentAssembly.GetManifestResourceStream(path)
 
     End Function
 

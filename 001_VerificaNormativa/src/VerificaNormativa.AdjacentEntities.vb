@@ -20,7 +20,7 @@ Partial Public Class VerificaNormativa
         ' 0.3). The check uses <=, so R = 225 is flagged too. A zero radius also qualifies and
         ' gives E = Infinity, because Double division does not throw.
         If (Radius <= 225) Then
-            Dim tmp As String
+            Dim message As String
             Dim ChildNode As TreeNode = Nodo.Nodes.Add("Alargamiento en curva")
             IconaNodo(ChildNode, "BLUE_WARNING")
             ' Nodo must have a parent and a grandparent, because the warning icon is pushed two
@@ -28,9 +28,9 @@ Partial Public Class VerificaNormativa
             IconaNodo(ChildNode.Parent, "BLUE_WARNING")
             IconaNodo(ChildNode.Parent.Parent, "BLUE_WARNING")
 
-            tmp = "Se requiere alargamiento en curva: radio R = " & Math.Round(Radius, 3) & " < 45/0.2 = 225; E = " & Math.Round(45.0 / Radius, 3)
-            writer.WriteLine(" ????? > " & tmp)
-            Dim ChildNode1 As TreeNode = ChildNode.Nodes.Add(tmp)
+            message = "Se requiere alargamiento en curva: radio R = " & Math.Round(Radius, 3) & " < 45/0.2 = 225; E = " & Math.Round(45.0 / Radius, 3)
+            writer.WriteLine(" ????? > " & message)
+            Dim ChildNode1 As TreeNode = ChildNode.Nodes.Add(message)
             IconaNodo(ChildNode1, "BLUE_WARNING")
         End If
     End Sub
@@ -89,15 +89,14 @@ Partial Public Class VerificaNormativa
                     End If
             End Select
             'trovato caso buca da tappare
-            Dim tmp$ = message
-            Dim ChildNode As TreeNode = Nodo.Nodes.Add(tmp)
+            Dim ChildNode As TreeNode = Nodo.Nodes.Add(message)
 
             ' The STOP icon goes on the new node, and WARNING goes on its parent and grandparent,
             ' so Nodo needs two ancestors.
             IconaNodo(ChildNode, "STOP")
             IconaNodo(ChildNode.Parent, "WARNING")
             IconaNodo(ChildNode.Parent.Parent, "WARNING")
-            writer.WriteLine("**NO** > " & tmp)
+            writer.WriteLine("**NO** > " & message)
         Catch ex As System.Exception
             ' Any failure in the lookups returns False without adding a node or a report line.
             ' This cannot be told apart from a detected problem.

@@ -469,15 +469,7 @@ Partial Public Class VerificaNormativa
     Private Sub Verifica_Clotoide(ByVal i As Integer, ByVal subelement As String, ByVal oSPiral As AlignmentSpiral, ByVal Tree As TreeNodeCollection, ByVal writer As StreamWriter, ByVal speed As Double) 'passaggio diretto
 
 
-        Dim _A As Double = oSPiral.A
-        Dim _Rin As Double = oSPiral.RadiusIn
-        Dim _Rout As Double = oSPiral.RadiusOut
-        Dim _em As Double = oSPiral.EndStation
-        Dim _sm As Double = oSPiral.StartStation
-        Dim _ps As Point2d = oSPiral.StartPoint
-        Dim _pf As Point2d = oSPiral.EndPoint
-        Dim _currentDesignSpeed As Double = speed
-        Verifica_Clotoide_Output(i, subelement, _sm, _em, _A, _Rin, _Rout, _currentDesignSpeed, _ps, _pf, Tree, writer)
+        Verifica_Clotoide_Output(i, subelement, oSPiral.StartStation, oSPiral.EndStation, oSPiral.A, oSPiral.RadiusIn, oSPiral.RadiusOut, speed, oSPiral.StartPoint, oSPiral.EndPoint, Tree, writer)
 
     End Sub
     ''' <summary>
@@ -487,14 +479,7 @@ Partial Public Class VerificaNormativa
     Private Sub Verifica_Clotoide(ByVal i As Object, ByVal subelement As String, ByVal oSPiral As AlignmentSubEntitySpiral, ByVal HighestDesignSpeed As Double, ByVal Tree As TreeNodeCollection, ByVal writer As StreamWriter) 'passaggio diretto
 
 
-        Dim _A As Double = oSPiral.A
-        Dim _Rin As Double = oSPiral.RadiusIn
-        Dim _Rout As Double = oSPiral.RadiusOut
-        Dim _em As Double = oSPiral.EndStation
-        Dim _sm As Double = oSPiral.StartStation
-        Dim _ps As Point2d = oSPiral.StartPoint
-        Dim _pf As Point2d = oSPiral.EndPoint
-        Verifica_Clotoide_Output(i, subelement, _sm, _em, _A, _Rin, _Rout, HighestDesignSpeed, _ps, _pf, Tree, writer)
+        Verifica_Clotoide_Output(i, subelement, oSPiral.StartStation, oSPiral.EndStation, oSPiral.A, oSPiral.RadiusIn, oSPiral.RadiusOut, HighestDesignSpeed, oSPiral.StartPoint, oSPiral.EndPoint, Tree, writer)
 
     End Sub
     ''' <summary>

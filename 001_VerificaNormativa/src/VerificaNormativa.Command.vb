@@ -397,8 +397,7 @@ Partial Public Class VerificaNormativa
                                     ' switch it to WARNING, and no check sets it back.
                                     IconaNodo(myNodonodo, "OK")
 
-                                    Dim Angolo_successivo As Object
-                                    Angolo_successivo = Check_Adjacent_Entity(i, m_Alignment.Entities, Entita_Succ, myNodonodo, file)
+                                    Check_Adjacent_Entity(i, m_Alignment.Entities, Entita_Succ, myNodonodo, file)
 
                                     myNodonodo = myNodonodo.Nodes.Add("Longitud minima recta")
 
@@ -842,7 +841,6 @@ Partial Public Class VerificaNormativa
                                     ' .1 and its exit spiral .2.
                                     If (entity.EntityType = AlignmentEntityType.SpiralCurveSpiral Or entity.EntityType = AlignmentEntityType.SpiralCurve) Then
                                         'processo la spirale
-                                        Dim Spiral_In As AlignmentSubEntitySpiral = SCS_curve.SpiralIn
                                         'Controllo la clotoide d'ingresso
                                         If (SCS_curve.SpiralIn.SpiralDefinition = SpiralDefinitionType.Clothoid) Then
                                             Verifica_Clotoide(i, "." & Counter_clotoide, SCS_curve.SpiralIn, Vel_progetto_clotoide, myPalette.TreeView1.Nodes, file)
@@ -1000,7 +998,6 @@ Partial Public Class VerificaNormativa
                                     Dim Vel_progetto_clotoide As Double = cur_velprg
 
                                     'processo la prima spirale
-                                    Dim Spiral_In As AlignmentSubEntitySpiral = SSC_curve.Spiral1
                                     'Controllo la clotoide d'ingresso A
                                     If SSC_curve.Spiral1.SpiralDefinition = SpiralDefinitionType.Clothoid Then
                                         Verifica_Clotoide(i, "." & Counter_clotoide, SSC_curve.Spiral1, Vel_progetto_clotoide, myPalette.TreeView1.Nodes, file)
@@ -1156,7 +1153,6 @@ Partial Public Class VerificaNormativa
                                     End If
                                     Counter_clotoide += 1
                                     'processo la terza spirale
-                                    Spiral_In = SSC_curve.Spiral3
                                     ' Spiral3 is checked with the speed left from the previous
                                     ' step. No calcolaVelMax call is made for its own stations.
                                     If SSC_curve.Spiral3.SpiralDefinition = SpiralDefinitionType.Clothoid Then
@@ -1465,7 +1461,7 @@ Partial Public Class VerificaNormativa
                                     Dim ultimomsg As String = " El tipo de elemento no es compatible: [" & entity.GetType.ToString & " (" & entity.EntityType & ")" & "]"
                                     file.WriteLine()
                                     file.WriteLine("ID=" & (i + 1) & ultimomsg)
-                                    myNodonodo = myPalette.TreeView1.Nodes.Add(Convert.ToString(i + 1), CStr(i + 1 & " -" & ultimomsg))
+                                    myNodonodo = myPalette.TreeView1.Nodes.Add(Convert.ToString(i + 1), i + 1 & " -" & ultimomsg)
                                     'analisi generico elemento dell'entita'
                                     Dim curv As AlignmentCurve = entity
                                     Dim lunghezza As Double = curv.EndStation - curv.StartStation

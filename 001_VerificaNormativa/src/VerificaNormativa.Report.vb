@@ -212,8 +212,8 @@ Partial Public Class VerificaNormativa
 
             ' mostro la form (al centro), riempo se ci sono "VelocitàMax" e "stringone" nell'XDATA
             myForm.DesktopLocation = New System.Drawing.Point( _
-                  CType((Screen.PrimaryScreen.Bounds.Width - myForm.Width) / 2, Integer), _
-                  CType((Screen.PrimaryScreen.Bounds.Height - myForm.Height) / 2, Integer))
+                  (Screen.PrimaryScreen.Bounds.Width - myForm.Width) / 2, _
+                  (Screen.PrimaryScreen.Bounds.Height - myForm.Height) / 2)
             ' Blocks until the form closes. Any result other than OK cancels the analysis.
             Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(myForm)
 
@@ -308,7 +308,7 @@ Partial Public Class VerificaNormativa
                             myWriter.WriteLine("ID=" & movSegmento + 1 & " Rectilíneo, desde la estación inicial " & ScriviProgressiva(currentLn.StartStation) & " hasta " & ScriviProgressiva(currentLn.EndStation) & " [Longitud=" & System.Math.Round(lunRettifilo, 3) & "m]")
                             ' The report shows the alignment's HighestDesignSpeed for reference
                             ' only; the checks use velRettifilo.
-                            myWriter.WriteLine("       > Velocidad = " & CType(System.Math.Round(velRettifilo, 2), String) & ", Velocidad máxima = " & CType(currentLn.HighestDesignSpeed, String) & "Km/h")
+                            myWriter.WriteLine("       > Velocidad = " & System.Math.Round(velRettifilo, 2) & ", Velocidad máxima = " & currentLn.HighestDesignSpeed & "Km/h")
 
                             ' aggiungo un ramo all'albero
                             myNode = myPalette.TreeView1.Nodes.Add( _
@@ -317,12 +317,12 @@ Partial Public Class VerificaNormativa
                             myNode = myNode.Nodes.Add("Progresivas")
                             myNode.Nodes.Add("Inicial = " & ScriviProgressiva(currentLn.StartStation))
                             myNode.Nodes.Add("Final = " & ScriviProgressiva(currentLn.EndStation))
-                            myNode.Nodes.Add("Velocidad = " & CType(System.Math.Round(velRettifilo, 2), String) & "Km/h")
+                            myNode.Nodes.Add("Velocidad = " & System.Math.Round(velRettifilo, 2) & "Km/h")
                             ' torno indietro...
                             myNode = myNode.Parent
                             ' parametri geometrici (Corrente)
                             myNode = myNode.Nodes.Add("Parámetros Geométricos")
-                            myNode.Nodes.Add("Longitud = " & CType(System.Math.Round(lunRettifilo, 3), String) & "m")
+                            myNode.Nodes.Add("Longitud = " & System.Math.Round(lunRettifilo, 3) & "m")
                             ScriviPuntoInicialFinal(currentLn.StartPoint, currentLn.EndPoint, myNode, myWriter)
                             ' torno indietro...
                             myNode = myNode.Parent
@@ -340,7 +340,7 @@ Partial Public Class VerificaNormativa
                             IconaNodo(myNode, "OK")
 
                             ' attenzione: questo controllo deve essere fatto su TUTTI i segmenti...
-                            Dim adjEntity As Object = Check_Adjacent_Entity(movSegmento, m_Alignment.Entities, Entita_Succ, myNode, myWriter)
+                            Check_Adjacent_Entity(movSegmento, m_Alignment.Entities, Entita_Succ, myNode, myWriter)
                             myNode = myNode.Nodes.Add("Longitud mínima de la recta")
                             ' (controllo) lunghezza minima del rettifilo
                             If (velRettifilo >= 40 And velRettifilo <= 140) Then
@@ -357,7 +357,7 @@ Partial Public Class VerificaNormativa
                                 myWriter.WriteLine("**NO** > La Velocidad de diseño es " & velRettifilo & "Km/h y no está entre 40 y 140 Km/h")
                                 myNode.ImageKey = "WARNING"
                                 myNode.SelectedImageKey = "WARNING"
-                                Dim localNode = myNode.Nodes.Add("La Velocidad de diseño es " & CType(velRettifilo, String) & "Km/h y no está entre 40 y 140 Km/h")
+                                Dim localNode = myNode.Nodes.Add("La Velocidad de diseño es " & velRettifilo & "Km/h y no está entre 40 y 140 Km/h")
                                 IconaNodo(localNode, "STOP")
                                 IconaNodo(myNode.Parent, "WARNING")
                                 IconaNodo(myNode.Parent.Parent, "WARNING")
@@ -386,7 +386,6 @@ Partial Public Class VerificaNormativa
 
                             ' rapporto tra recta e raggi delle curve collegate
                             '    (devo fare alcuni controlli per vedere se ci sono oppure no)
-                            Dim myException As Boolean = False
 
                             ' WRITE TO OUT FILE THE RESULT OF ANALYSIS ***************
                             Try
@@ -468,7 +467,7 @@ Partial Public Class VerificaNormativa
                                 If (ex.HResult = -2147024809) Then
                                     MsgBox("ERROR: el trazado presenta interrupciones / no es continuo", MsgBoxStyle.Critical, "ERROR [ST009]")
                                 Else
-                                    MsgBox("ERROR de sistema - " & ex.Message, MsgBoxStyle.Critical, "ERROR [" & CType(ex.HResult, String) & "]")
+                                    MsgBox("ERROR de sistema - " & ex.Message, MsgBoxStyle.Critical, "ERROR [" & ex.HResult & "]")
                                 End If
                                 myWriter.Close()
                                 Exit Sub
@@ -543,7 +542,7 @@ Partial Public Class VerificaNormativa
                             MinRadius = RaggioMinimo(Input_tipo_strada)
                             myWriter.WriteLine()
                             myWriter.WriteLine("ID=" & movSegmento + 1 & " Curva circular, desde la estación progresiva " & ScriviProgressiva(currentArc.StartStation) & " a " & ScriviProgressiva(currentArc.EndStation) & " [Longitud=" & Math.Round(lunCurCircolare, 3) & "m, Radio=" & Math.Round(radiCirc, 3) & "]")
-                            myWriter.WriteLine("       > Velocidad = " & CType(Math.Round(velCurCircolare, 2), String) & ", Velocidad máxima = " & CType(currentArc.HighestDesignSpeed, String) & "Km/h)")
+                            myWriter.WriteLine("       > Velocidad = " & Math.Round(velCurCircolare, 2) & ", Velocidad máxima = " & currentArc.HighestDesignSpeed & "Km/h)")
                             ' aggiungo un ramo all'albero
                             myNode = myPalette.TreeView1.Nodes.Add( _
                              Convert.ToString(movSegmento + 1), _
@@ -551,14 +550,14 @@ Partial Public Class VerificaNormativa
                             myNode = myNode.Nodes.Add("Progresiva")
                             myNode.Nodes.Add("Inicial = " & ScriviProgressiva(currentArc.StartStation))
                             myNode.Nodes.Add("Final = " & ScriviProgressiva(currentArc.EndStation))
-                            myNode.Nodes.Add("Velocidad = " & CType(Math.Round(velCurCircolare, 2), String) & "Km/h")
+                            myNode.Nodes.Add("Velocidad = " & Math.Round(velCurCircolare, 2) & "Km/h")
                             ' torno indietro...
                             myNode = myNode.Parent
 
                             ' parametri geometrici (Corrente)
                             myNode = myNode.Nodes.Add("Parametri Geometrici")
-                            myNode.Nodes.Add("Longitud = " & CType(Math.Round(lunCurCircolare, 3), String) & "m")
-                            myNode.Nodes.Add("Radio = " & CType(Math.Round(currentArc.Radius, 3), String) & "m")
+                            myNode.Nodes.Add("Longitud = " & Math.Round(lunCurCircolare, 3) & "m")
+                            myNode.Nodes.Add("Radio = " & Math.Round(currentArc.Radius, 3) & "m")
                             ScriviPuntoInicialFinal(currentArc.StartPoint, currentArc.EndPoint, myNode, myWriter)
                             ' torno indietro...
                             myNode = myNode.Parent
@@ -581,14 +580,14 @@ Partial Public Class VerificaNormativa
                             myNode = myNode.Nodes.Add("Desarrollo mínimo de la curva")
                             ' (controllo) lunghezza minima della curva circolare
                             If (lunCurCircolare >= velCurCircolare * 2.5 / 3.6) Then
-                                myWriter.WriteLine("       > Desarrollo de la curva OK (mayor a " & CType(Math.Round(velCurCircolare * 2.5 / 3.6, 3), String) & "m - espacio recorrido en 2.5s a " & CType(velCurCircolare, String) & "Km/h)")
+                                myWriter.WriteLine("       > Desarrollo de la curva OK (mayor a " & Math.Round(velCurCircolare * 2.5 / 3.6, 3) & "m - espacio recorrido en 2.5s a " & velCurCircolare & "Km/h)")
                                 myNode.ImageKey = "OK"
                                 myNode.SelectedImageKey = "OK"
                             Else
-                                myWriter.WriteLine("**NO** > Desarrollo de la curva menor a " & CType(Math.Round(velCurCircolare * 2.5 / 3.6, 3), String) & "m - espacio recorrido en 2.5s a " & CType(velCurCircolare, String) & "Km/h")
+                                myWriter.WriteLine("**NO** > Desarrollo de la curva menor a " & Math.Round(velCurCircolare * 2.5 / 3.6, 3) & "m - espacio recorrido en 2.5s a " & velCurCircolare & "Km/h")
                                 myNode.ImageKey = "WARNING"
                                 myNode.SelectedImageKey = "WARNING"
-                                Dim localNode As TreeNode = myNode.Nodes.Add("Desarrollo de la curva menor a " & CType(Math.Round(velCurCircolare * 2.5 / 3.6, 3), String) & "m - espacio recorrido en 2.5s a " & CType(velCurCircolare, String) & "Km/h")
+                                Dim localNode As TreeNode = myNode.Nodes.Add("Desarrollo de la curva menor a " & Math.Round(velCurCircolare * 2.5 / 3.6, 3) & "m - espacio recorrido en 2.5s a " & velCurCircolare & "Km/h")
                                 IconaNodo(localNode, "STOP")
                                 IconaNodo(myNode.Parent, "WARNING")
                                 IconaNodo(myNode.Parent.Parent, "WARNING")
@@ -598,14 +597,14 @@ Partial Public Class VerificaNormativa
 
                             myNode = myNode.Nodes.Add("Radio mínimo de la curva")
                             If (radiCirc >= MinRadius) Then
-                                myWriter.WriteLine("       > Radio MÍNIMO de la curva OK (R=" & CType(Math.Round(radiCirc, 3), String) & "m mayor a R_min=" & Math.Round(MinRadius, 3) & "m para tipo de carretera='" & Input_tipo_strada & "')")
+                                myWriter.WriteLine("       > Radio MÍNIMO de la curva OK (R=" & Math.Round(radiCirc, 3) & "m mayor a R_min=" & Math.Round(MinRadius, 3) & "m para tipo de carretera='" & Input_tipo_strada & "')")
                                 myNode.ImageKey = "OK"
                                 myNode.SelectedImageKey = "OK"
                             Else
-                                myWriter.WriteLine("**NO** > Radio de la curva inferior al mínimo (R=" & CType(Math.Round(radiCirc, 3), String) & "m menor a R_min=" & Math.Round(MinRadius, 3) & "m para tipo de carretera='" & Input_tipo_strada & "')")
+                                myWriter.WriteLine("**NO** > Radio de la curva inferior al mínimo (R=" & Math.Round(radiCirc, 3) & "m menor a R_min=" & Math.Round(MinRadius, 3) & "m para tipo de carretera='" & Input_tipo_strada & "')")
                                 myNode.ImageKey = "WARNING"
                                 myNode.SelectedImageKey = "WARNING"
-                                Dim localNode As TreeNode = myNode.Nodes.Add("Radio de la curva inferior al mínimo (R=" & CType(Math.Round(radiCirc, 3), String) & "m menor a R_min=" & Math.Round(MinRadius, 3) & "m para tipo de carretera='" & Input_tipo_strada & "')")
+                                Dim localNode As TreeNode = myNode.Nodes.Add("Radio de la curva inferior al mínimo (R=" & Math.Round(radiCirc, 3) & "m menor a R_min=" & Math.Round(MinRadius, 3) & "m para tipo de carretera='" & Input_tipo_strada & "')")
                                 IconaNodo(localNode, "STOP")
                                 IconaNodo(myNode.Parent, "WARNING")
                                 IconaNodo(myNode.Parent.Parent, "WARNING")
@@ -737,11 +736,10 @@ Partial Public Class VerificaNormativa
 
                             ' clotoide in Entrata
                             If (currentEntity.EntityType = AlignmentEntityType.SpiralCurveSpiral) Or (currentEntity.EntityType = AlignmentEntityType.SpiralCurve) Then
-                                Dim spiraleIn As AlignmentSubEntitySpiral = actSegment.SpiralIn
                                 If (actSegment.SpiralIn.SpiralDefinition = Autodesk.Civil.SpiralType.Clothoid) Then
-                                    Verifica_Clotoide(movSegmento, "." & CType(subEntCount, String), actSegment.SpiralIn, VelArco, myPalette.TreeView1.Nodes, myWriter)
+                                    Verifica_Clotoide(movSegmento, "." & subEntCount, actSegment.SpiralIn, VelArco, myPalette.TreeView1.Nodes, myWriter)
                                 Else
-                                    Not_A_Clothoid(movSegmento, "." & CType(subEntCount, String), actSegment.SpiralIn, myPalette.TreeView1.Nodes, myWriter)
+                                    Not_A_Clothoid(movSegmento, "." & subEntCount, actSegment.SpiralIn, myPalette.TreeView1.Nodes, myWriter)
                                 End If
                                 subEntCount += 1
                             End If
@@ -758,19 +756,19 @@ Partial Public Class VerificaNormativa
                             myWriter.WriteLine("ID=" & movSegmento + 1 & "." & subEntCount & " Curva circular, desde la estación progresiva " & ScriviProgressiva(actArc.StartStation) & " a " & ScriviProgressiva(actArc.EndStation) & " [Longitud=" & Math.Round(lunCurCircolare, 3) & "m, Radio=" & Math.Round(actArc.Radius, 3) & "]")
                             ' aggiungo un ramo all'albero
                             myNode = myPalette.TreeView1.Nodes.Add( _
-                             Convert.ToString(movSegmento + 1) & "." & CType(subEntCount, String), _
-                             Convert.ToString(movSegmento + 1) & "." & CType(subEntCount, String) & " - Curva circular")
+                             Convert.ToString(movSegmento + 1) & "." & subEntCount, _
+                             Convert.ToString(movSegmento + 1) & "." & subEntCount & " - Curva circular")
                             myNode = myNode.Nodes.Add("Progresiva")
                             myNode.Nodes.Add("Inicial = " & ScriviProgressiva(actArc.StartStation))
                             myNode.Nodes.Add("Final = " & ScriviProgressiva(actArc.EndStation))
-                            myNode.Nodes.Add("Velocidad = " & CType(Math.Round(VelArco, 2), String) & "Km/h")
+                            myNode.Nodes.Add("Velocidad = " & Math.Round(VelArco, 2) & "Km/h")
                             ' torno indietro...
                             myNode = myNode.Parent
 
                             ' parametri geometrici (Corrente)
                             myNode = myNode.Nodes.Add("Parámetros Geométricos")
-                            myNode.Nodes.Add("Longitud = " & CType(Math.Round(lunCurCircolare, 3), String) & "m")
-                            myNode.Nodes.Add("Radio = " & CType(Math.Round(actArc.Radius, 3), String) & "m")
+                            myNode.Nodes.Add("Longitud = " & Math.Round(lunCurCircolare, 3) & "m")
+                            myNode.Nodes.Add("Radio = " & Math.Round(actArc.Radius, 3) & "m")
                             ScriviPuntoInicialFinal(actArc.StartPoint, actArc.EndPoint, myNode, myWriter)
                             ' torno indietro...
                             myNode = myNode.Parent
@@ -781,17 +779,17 @@ Partial Public Class VerificaNormativa
                             myNode.ImageKey = "OK"
                             myNode.SelectedImageKey = "OK"
 
-                            Verifica_Allargamento(movSegmento, "." & CType(subEntCount, String), actArc.Radius, myNode, myWriter)
+                            Verifica_Allargamento(movSegmento, "." & subEntCount, actArc.Radius, myNode, myWriter)
 
                             myNode = myNode.Nodes.Add("Longitud mínima de la curva")
                             If (lunCurCircolare >= VelArco * 2.5 / 3.6) Then
-                                myWriter.WriteLine("       > Longitud de la curva OK (mayor que " & CType(Math.Round(VelArco * 2.5 / 3.6, 3), String) & "m - espacio recorrido en 2.5s a " & CType(VelArco, String) & "Km/h)")
+                                myWriter.WriteLine("       > Longitud de la curva OK (mayor que " & Math.Round(VelArco * 2.5 / 3.6, 3) & "m - espacio recorrido en 2.5s a " & VelArco & "Km/h)")
                                 myNode.ImageKey = "OK"
                                 myNode.SelectedImageKey = "OK"
                             Else
-                                myWriter.WriteLine("**NO** > Longitud de la curva menor que " & CType(Math.Round(VelArco * 2.5 / 3.6, 3), String) & "m - espacio recorrido en 2.5s a " & CType(VelArco, String) & "Km/h")
+                                myWriter.WriteLine("**NO** > Longitud de la curva menor que " & Math.Round(VelArco * 2.5 / 3.6, 3) & "m - espacio recorrido en 2.5s a " & VelArco & "Km/h")
                                 myNode.ImageKey = "WARNING"
-                                Dim localNode As TreeNode = myNode.Nodes.Add("Longitud de la curva menor que " & CType(Math.Round(VelArco * 2.5 / 3.6, 3), String) & "m - espacio recorrido en 2.5s a " & CType(VelArco, String) & "Km/h")
+                                Dim localNode As TreeNode = myNode.Nodes.Add("Longitud de la curva menor que " & Math.Round(VelArco * 2.5 / 3.6, 3) & "m - espacio recorrido en 2.5s a " & VelArco & "Km/h")
                                 IconaNodo(localNode, "STOP")
                                 myNode.Parent.SelectedImageKey = "WARNING"
                                 myNode.Parent.ImageKey = "WARNING"
@@ -804,14 +802,14 @@ Partial Public Class VerificaNormativa
                             radiCirc = actArc.Radius
                             MinRadius = RaggioMinimo(Input_tipo_strada)
                             If (radiCirc >= MinRadius) Then
-                                myWriter.WriteLine("       > Radio MÍN de la curva OK (R=" & CType(Math.Round(radiCirc, 3), String) & "m mayor que R_min=" & MinRadius & "m para tipo de carretera='" & Input_tipo_strada & "')")
+                                myWriter.WriteLine("       > Radio MÍN de la curva OK (R=" & Math.Round(radiCirc, 3) & "m mayor que R_min=" & MinRadius & "m para tipo de carretera='" & Input_tipo_strada & "')")
                                 myNode.ImageKey = "OK"
                                 myNode.SelectedImageKey = "OK"
                             Else
-                                myWriter.WriteLine("**NO** > Radio de la curva inferior al mínimo (R=" & CType(Math.Round(radiCirc, 3), String) & "m menor que R_min=" & MinRadius & "m para tipo de carretera='" & Input_tipo_strada & "')")
+                                myWriter.WriteLine("**NO** > Radio de la curva inferior al mínimo (R=" & Math.Round(radiCirc, 3) & "m menor que R_min=" & MinRadius & "m para tipo de carretera='" & Input_tipo_strada & "')")
                                 myNode.ImageKey = "WARNING"
                                 myNode.SelectedImageKey = "WARNING"
-                                Dim localNode As TreeNode = myNode.Nodes.Add("Radio de la curva inferior al mínimo (R=" & CType(Math.Round(radiCirc, 3), String) & "m menor que R_min=" & MinRadius & "m para tipo de carretera='" & Input_tipo_strada & "')")
+                                Dim localNode As TreeNode = myNode.Nodes.Add("Radio de la curva inferior al mínimo (R=" & Math.Round(radiCirc, 3) & "m menor que R_min=" & MinRadius & "m para tipo de carretera='" & Input_tipo_strada & "')")
                                 IconaNodo(localNode, "STOP")
                                 myNode.Parent.SelectedImageKey = "WARNING"
                                 myNode.Parent.ImageKey = "WARNING"
@@ -837,9 +835,9 @@ Partial Public Class VerificaNormativa
                                     Catch
                                     End Try
                                     VelArco = velDiprogetto
-                                    Verifica_Clotoide(movSegmento, "." & CType(subEntCount, String), actSegment.SpiralOut, VelArco, myPalette.TreeView1.Nodes, myWriter)
+                                    Verifica_Clotoide(movSegmento, "." & subEntCount, actSegment.SpiralOut, VelArco, myPalette.TreeView1.Nodes, myWriter)
                                 Else
-                                    Not_A_Clothoid(movSegmento, "." & CType(subEntCount, String), actSegment.SpiralOut, myPalette.TreeView1.Nodes, myWriter)
+                                    Not_A_Clothoid(movSegmento, "." & subEntCount, actSegment.SpiralOut, myPalette.TreeView1.Nodes, myWriter)
                                 End If
                             End If
 
@@ -1004,7 +1002,7 @@ Partial Public Class VerificaNormativa
 
 
                         Case Else
-                            Dim descriptiope As String = "Tipo de elemnento no compatible: [" & currentEntity.GetType.ToString & " (" & CType(currentEntity.EntityType, String) & ")]"
+                            Dim descriptiope As String = "Tipo de elemnento no compatible: [" & currentEntity.GetType.ToString & " (" & currentEntity.EntityType & ")]"
                             myWriter.WriteLine()
                             myWriter.WriteLine("ID=" & movSegmento + 1 & descriptiope)
 
@@ -1020,7 +1018,7 @@ Partial Public Class VerificaNormativa
                             lunRettifilo = (act_curve.EndStation - act_curve.StartStation)
 
                             myNode = myNode.Nodes.Add("Parámetros Geométricos")
-                            myNode.Nodes.Add("Longitud = " & CType(Math.Round(lunRettifilo, 3), String) & "m")
+                            myNode.Nodes.Add("Longitud = " & Math.Round(lunRettifilo, 3) & "m")
                             ScriviPuntoInicialFinal(act_curve.StartPoint, act_curve.EndPoint, myNode, myWriter)
 
                             myNode = myNode.Parent

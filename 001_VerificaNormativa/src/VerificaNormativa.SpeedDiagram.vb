@@ -40,8 +40,7 @@ Partial Public Class VerificaNormativa
             ' A cancelled pick leaves the ObjectId null, so Nothing is returned.
             If Not per.ObjectId.IsNull Then
                 Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-                    Dim selEntita As ObjectId = per.ObjectId
-                    selDiagramma = TryCast(tr.GetObject(selEntita, OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Profile)
+                    selDiagramma = TryCast(tr.GetObject(per.ObjectId, OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Profile)
                 End Using
             End If
         Catch ex As SystemException

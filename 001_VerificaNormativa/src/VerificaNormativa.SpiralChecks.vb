@@ -25,10 +25,6 @@ Partial Public Class VerificaNormativa
                                          ByVal StartPoint As Point2d, ByVal EndPoint As Point2d,
                                          ByVal Tree As TreeNodeCollection, ByVal writer As System.IO.StreamWriter)
 
-        'DEFINIZIONE VELOCITA
-        Dim Ve As Double
-        Ve = SegSpeed
-
         'DEFINIZIONI LUNGHEZZE
         Dim L_Clot As Double
         ' The length is the station difference, for example 1250.000 - 1180.000 = 70.000 m.
@@ -42,7 +38,7 @@ Partial Public Class VerificaNormativa
                 " hasta " & ScriviProgressiva(EndStation) & " [Longitud=" & Math.Round(L_Clot, 3) &
                 "m, A=" & Math.Round(A, 3) & "]")
         ' The speed is written unrounded here, but the tree rounds it to two decimals.
-        writer.WriteLine("       > Velocidad establecida = " & Ve & "Km/h")
+        writer.WriteLine("       > Velocidad establecida = " & SegSpeed & "Km/h")
 
         'SCRITTURA ALBERO PROGRESSIVE
         Dim nodo_1 As TreeNode
@@ -50,7 +46,7 @@ Partial Public Class VerificaNormativa
         nodo_1 = nodo_1.Nodes.Add("Progresivas")
         nodo_1.Nodes.Add("Inicial = " + ScriviProgressiva(StartStation))
         nodo_1.Nodes.Add("Final = " + ScriviProgressiva(EndStation))
-        nodo_1.Nodes.Add("Velocidad = " & Math.Round(Ve, 2) & "Km/h")
+        nodo_1.Nodes.Add("Velocidad = " & Math.Round(SegSpeed, 2) & "Km/h")
 
         'SCRITTURA ALBERO COORDINATE PUNTI INIZIALE E FINALE
         nodo_1 = nodo_1.Parent
@@ -74,19 +70,19 @@ Partial Public Class VerificaNormativa
         'NORMATIVA: LIMITAZIONE DALLA TRANSIZIONE DELLA SOPRAELEVAZIONE 
         'SCRITTURA ALBERO LIMITAZIONE DALLA TRANSIZIONE DELLA SOPRAELEVAZIONE
         nodo_1 = nodo_1.Nodes.Add("Limitación por transición del peralte")
-        Call Check_Criterio_Rollio(StartStation, EndStation, i + 1, nodo_1, A, Ve, Rin, Rout, writer)
+        Call Check_Criterio_Rollio(StartStation, EndStation, i + 1, nodo_1, A, SegSpeed, Rin, Rout, writer)
 
         'NORMATIVA: LIMITAZIONE DALL'ACCELERAZIONE CENTRIFUGA
         'SCRITTURA ALBERO LIMITAZIONE ACCELERAZIONE CENTRIFUGA
         nodo_1 = nodo_1.Parent
         nodo_1 = nodo_1.Nodes.Add("Limitación de la aceleración centrífuga")
-        Call Check_Limitazione_Contraccolpo(StartStation, EndStation, i + 1, nodo_1, A, Ve, Rin, Rout, writer)
+        Call Check_Limitazione_Contraccolpo(StartStation, EndStation, i + 1, nodo_1, A, SegSpeed, Rin, Rout, writer)
 
         'NORMATIVA: LIMITAZIONE DALL'ACCELERAZIONE CENTRIFUGA SEMPLIFICATO
         'SCRITTURA ALBERO LIMITAZIONE ACCELERAZIONE CENTRIFUGA SEMPLIFICATO
         nodo_1 = nodo_1.Parent
         nodo_1 = nodo_1.Nodes.Add("Limitación de la aceleración centrífuga simplificada")
-        Call Check_Limitazione_Contraccolpo_semplificata(StartStation, EndStation, i + 1, nodo_1, A, Ve, Rin, Rout,
+        Call Check_Limitazione_Contraccolpo_semplificata(StartStation, EndStation, i + 1, nodo_1, A, SegSpeed, Rin, Rout,
                                                          writer)
 
         'NORMATIVA: CRITERIO OTTICO

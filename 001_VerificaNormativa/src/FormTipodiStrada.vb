@@ -18,7 +18,7 @@ Public Class FormTipodiStrada
     Dim Default_Speed As String
     Public selVel As Autodesk.Civil.DatabaseServices.Profile = Nothing
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
+    Private Sub ButtonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
@@ -37,7 +37,7 @@ Public Class FormTipodiStrada
         Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAnnulla.Click
+    Private Sub ButtonAnnulla_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAnnulla.Click
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
@@ -55,7 +55,7 @@ Public Class FormTipodiStrada
     ''' FormReset and FormPopulateSpeedRadius must have run before the form loads, or speed_radius
     ''' is Nothing.
     ''' </summary>
-    Private Sub FormClassiStrade_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormTipodiStrada_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ComboTipoStrada.SelectedIndex = 0
         TB_Vmax.Text = Convert.ToString(speed_radius(Vmax, 0))

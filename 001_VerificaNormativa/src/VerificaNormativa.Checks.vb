@@ -145,7 +145,7 @@ Partial Public Class VerificaNormativa
     ''' Full check of the rate of change of centripetal acceleration. It falls back to the
     ''' simplified 0.021 x V^2 rule when the cross slopes can't be read.
     ''' </summary>
-    Private Sub Check_Limitazione_Contraccolpo(ByVal StartStation As Double, ByVal EndStation As Double, ByVal p1 As Object, ByVal NodoCorrente As TreeNode, ByVal A1 As Double, ByVal speed As Double, ByVal Rin As Double, ByVal Rout As Double, ByVal writer As StreamWriter)
+    Private Sub Check_Limitazione_Contraccolpo(ByVal StartStation As Double, ByVal EndStation As Double, ByVal idElemento As Object, ByVal NodoCorrente As TreeNode, ByVal A1 As Double, ByVal speed As Double, ByVal Rin As Double, ByVal Rout As Double, ByVal writer As StreamWriter)
 
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim db As Database = HostApplicationServices.WorkingDatabase
@@ -228,7 +228,7 @@ Partial Public Class VerificaNormativa
     End Sub
 
 
-    Private Sub Check_Limitazione_Contraccolpo_semplificata(ByVal StartStation As Double, ByVal EndStation As Double, ByVal p1 As Object, ByVal NodoCorrente As TreeNode, ByVal A1 As Double, ByVal speed As Double, ByVal Rin As Double, ByVal Rout As Double, ByVal writer As StreamWriter)
+    Private Sub Check_Limitazione_Contraccolpo_semplificata(ByVal StartStation As Double, ByVal EndStation As Double, ByVal idElemento As Object, ByVal NodoCorrente As TreeNode, ByVal A1 As Double, ByVal speed As Double, ByVal Rin As Double, ByVal Rout As Double, ByVal writer As StreamWriter)
 
         Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim db As Database = HostApplicationServices.WorkingDatabase
@@ -369,7 +369,7 @@ Partial Public Class VerificaNormativa
         End Using
     End Sub
 
-    Private Sub Check_Criterio_Ottico(ByVal p1 As Object, ByVal NodoCorrente As TreeNode, ByVal A As Double, ByVal Rin As Double, ByVal Rout As Double, ByVal writer As StreamWriter)
+    Private Sub Check_Criterio_Ottico(ByVal idElemento As Object, ByVal NodoCorrente As TreeNode, ByVal A As Double, ByVal Rin As Double, ByVal Rout As Double, ByVal writer As StreamWriter)
         ' A radius of 1000000 or more counts as a straight end with no usable radius.
         Dim R_min As Double = 1000000
         Dim R_max As Double = 0
@@ -421,7 +421,7 @@ Partial Public Class VerificaNormativa
         End If
     End Sub
 
-    Private Sub Check_Uso_Clotoidi(ByVal p1 As Object, ByVal NodoCorrente As TreeNode, ByVal A1 As Double, ByVal A2 As Double, ByVal writer As StreamWriter)
+    Private Sub Check_Uso_Clotoidi(ByVal idElemento As Object, ByVal NodoCorrente As TreeNode, ByVal A1 As Double, ByVal A2 As Double, ByVal writer As StreamWriter)
 
         ' With A2 = 0 the ratio is Infinity, or NaN when A1 is also 0. Both comparisons are then
         ' false, so the check fails. A1 = 150 and A2 = 120 give 1.25, which passes.

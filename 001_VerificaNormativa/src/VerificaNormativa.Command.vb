@@ -473,8 +473,8 @@ Partial Public Class VerificaNormativa
                                         IconaNodo(myNodonodo, "OK")
 
                                         ' Search for previous arc
-                                        Dim ar2 As AlignmentArc
-                                        Dim CopySubEntity As AlignmentEntity
+                                        Dim arco_adiacente As AlignmentArc
+                                        Dim entita_adiacente As AlignmentEntity
 
                                         ' Infinity marks "no adjacent curve" for the test below.
                                         R1 = Double.PositiveInfinity
@@ -483,13 +483,13 @@ Partial Public Class VerificaNormativa
                                         ' For the first entity there is nothing before it, so R1
                                         ' stays infinite and only the next curve counts.
                                         If (i > 0) Then
-                                            CopySubEntity = m_Alignment.Entities.GetEntityByOrder(i - 1)
-                                            If (CopySubEntity.EntityType = AlignmentEntityType.Arc) Then
-                                                ar2 = CopySubEntity
-                                                R1 = ar2.Radius
-                                            ElseIf ((CopySubEntity.EntityType = AlignmentEntityType.SpiralCurveSpiral) Or (CopySubEntity.EntityType = AlignmentEntityType.SpiralCurve)) Then
+                                            entita_adiacente = m_Alignment.Entities.GetEntityByOrder(i - 1)
+                                            If (entita_adiacente.EntityType = AlignmentEntityType.Arc) Then
+                                                arco_adiacente = entita_adiacente
+                                                R1 = arco_adiacente.Radius
+                                            ElseIf ((entita_adiacente.EntityType = AlignmentEntityType.SpiralCurveSpiral) Or (entita_adiacente.EntityType = AlignmentEntityType.SpiralCurve)) Then
                                                 Dim scs As AlignmentSCS
-                                                scs = CopySubEntity
+                                                scs = entita_adiacente
                                                 R1 = scs.Arc.Radius
                                             Else
                                                 ' The lookup falls back to two entities back only
@@ -498,10 +498,10 @@ Partial Public Class VerificaNormativa
                                                 ' written. The two-back lookup accepts only a plain
                                                 ' Arc, not a spiral-curve group.
                                                 If (i - 1 > 0) Then
-                                                    CopySubEntity = m_Alignment.Entities.GetEntityByOrder(i - 2)
-                                                    If (CopySubEntity.EntityType = AlignmentEntityType.Arc) Then
-                                                        ar2 = CopySubEntity
-                                                        R1 = ar2.Radius
+                                                    entita_adiacente = m_Alignment.Entities.GetEntityByOrder(i - 2)
+                                                    If (entita_adiacente.EntityType = AlignmentEntityType.Arc) Then
+                                                        arco_adiacente = entita_adiacente
+                                                        R1 = arco_adiacente.Radius
                                                     Else
                                                         file.WriteLine("**NO** > No es posible obtener el radio de la curva anterior (Código 001)")
                                                         AggiungiNodoERROR(N_Rettilineo_No_Curva_Prec, myNodonodo)
@@ -521,23 +521,23 @@ Partial Public Class VerificaNormativa
                                             ' This mirrors the search for the previous curve. An
                                             ' Arc or an SCS/SC group gives its radius directly;
                                             ' otherwise the code looks two entities ahead.
-                                            CopySubEntity = m_Alignment.Entities.GetEntityByOrder(i + 1)
-                                            If (CopySubEntity.EntityType = AlignmentEntityType.Arc) Then
-                                                ar2 = CopySubEntity
-                                                R2 = ar2.Radius
-                                            ElseIf ((CopySubEntity.EntityType = AlignmentEntityType.SpiralCurveSpiral) Or (CopySubEntity.EntityType = AlignmentEntityType.SpiralCurve)) Then
+                                            entita_adiacente = m_Alignment.Entities.GetEntityByOrder(i + 1)
+                                            If (entita_adiacente.EntityType = AlignmentEntityType.Arc) Then
+                                                arco_adiacente = entita_adiacente
+                                                R2 = arco_adiacente.Radius
+                                            ElseIf ((entita_adiacente.EntityType = AlignmentEntityType.SpiralCurveSpiral) Or (entita_adiacente.EntityType = AlignmentEntityType.SpiralCurve)) Then
                                                 Dim scs As AlignmentSCS
-                                                scs = CopySubEntity
+                                                scs = entita_adiacente
                                                 R2 = scs.Arc.Radius
                                             Else
                                                 ' i + 2 is read only when it is still within
                                                 ' MaxEntityIndex. Otherwise Código 004 is written
                                                 ' and R2 stays infinite.
                                                 If (i + 1 < MaxEntityIndex) Then
-                                                    CopySubEntity = m_Alignment.Entities.GetEntityByOrder(i + 2)
-                                                    If (CopySubEntity.EntityType = AlignmentEntityType.Arc) Then
-                                                        ar2 = CopySubEntity
-                                                        R2 = ar2.Radius
+                                                    entita_adiacente = m_Alignment.Entities.GetEntityByOrder(i + 2)
+                                                    If (entita_adiacente.EntityType = AlignmentEntityType.Arc) Then
+                                                        arco_adiacente = entita_adiacente
+                                                        R2 = arco_adiacente.Radius
                                                     Else
                                                         file.WriteLine("**NO** > No es posible obtener el radio de la cuva siguiente (Código 003)")
                                                         AggiungiNodoERROR(N_Rettilineo_No_Curva_Succ, myNodonodo)
@@ -729,7 +729,7 @@ Partial Public Class VerificaNormativa
 
                                     ' This holds the spiral's A parameter for the
                                     ' consecutive-clothoid check. It stays -1 if A cannot be read.
-                                    Dim lunghezza_clotoide As Double = -1 'dato di parametro della clotoide
+                                    Dim parametro_A_clotoide As Double = -1 'dato di parametro della clotoide
                                     ' A standalone spiral keeps the speed found at its start
                                     ' station. calcolaVelMax is not called in this path.
                                     Dim Vel_progetto_clotoide As Double = cur_velprg 'velocita' di progetto definita in precedenza
@@ -740,7 +740,7 @@ Partial Public Class VerificaNormativa
                                     ' the handler that shows ERROR [999].
                                     Try
                                         Dim Curve As AlignmentSpiral = entity
-                                        lunghezza_clotoide = Curve.A
+                                        parametro_A_clotoide = Curve.A
                                         If Curve.SpiralDefinition = SpiralDefinitionType.Clothoid Then
                                             Verifica_Clotoide(i, "", Curve, myPalette.TreeView1.Nodes, file, Vel_progetto_clotoide)
                                         Else
@@ -751,7 +751,7 @@ Partial Public Class VerificaNormativa
                                         ' value is kept for the consecutive-clothoid check below.
                                         Dim SCS_curve As AlignmentSCS = entity
                                         Dim Spiral_In As AlignmentSubEntitySpiral = SCS_curve.SpiralIn
-                                        lunghezza_clotoide = Spiral_In.A
+                                        parametro_A_clotoide = Spiral_In.A
 
                                         ' calcola la velocita' di progetto
                                         Try
@@ -773,15 +773,15 @@ Partial Public Class VerificaNormativa
                                     End Try
 
                                     'verifica condizioni sulle clotoidi consecutive
-                                    Dim SubCurve As AlignmentEntity = Nothing
+                                    Dim entita_successiva As AlignmentEntity = Nothing
 
                                     ' The last entity has no successor, so the
                                     ' consecutive-clothoid check is skipped for it.
                                     If ((i + 1) < m_Alignment.Entities.Count) Then
-                                        SubCurve = m_Alignment.Entities.GetEntityByOrder(i + 1)
+                                        entita_successiva = m_Alignment.Entities.GetEntityByOrder(i + 1)
                                         ' The next entity must contain a spiral and have at least
-                                        ' one sub-entity before SubCurve(0) is read.
-                                        If (SubCurve.EntityType = AlignmentEntityType.Spiral Or SubCurve.EntityType = AlignmentEntityType.SpiralCurveSpiral Or SubCurve.EntityType = AlignmentEntityType.SpiralLineSpiral Or SubCurve.EntityType = AlignmentEntityType.SpiralCurve) And SubCurve.SubEntityCount > 0 Then
+                                        ' one sub-entity before entita_successiva(0) is read.
+                                        If (entita_successiva.EntityType = AlignmentEntityType.Spiral Or entita_successiva.EntityType = AlignmentEntityType.SpiralCurveSpiral Or entita_successiva.EntityType = AlignmentEntityType.SpiralLineSpiral Or entita_successiva.EntityType = AlignmentEntityType.SpiralCurve) And entita_successiva.SubEntityCount > 0 Then
                                             'la curva successiva contiene una clotoide
                                             If (myPalette.TreeView1.Nodes.Find(i + 1, False).Length < 1) Then
                                             Else
@@ -794,20 +794,20 @@ Partial Public Class VerificaNormativa
                                                 If myNodonodo.Nodes.Count < 3 Then myNodonodo = myNodonodo.Nodes.Add("Verificación normativa") Else myNodonodo = myNodonodo.Nodes(2)
                                                 myNodonodo.Nodes.Add("Se detectaron dos clotoides consecutivas")
                                                 myNodonodo = myNodonodo.Nodes.Add("Campo de utilización de la clotoide")
-                                                Select Case SubCurve.EntityType
+                                                Select Case entita_successiva.EntityType
                                                     Case AlignmentEntityType.Spiral
                                                         'SpiralOut A relativo alla SpiralIn (cambio di curvatura) con stessa V di progetto
                                                         Dim spiral_in As AlignmentSubEntitySpiral
                                                         ' The first sub-entity of the next group is taken as
                                                         ' its entry spiral. Its A value is compared with
                                                         ' this spiral's A.
-                                                        spiral_in = SubCurve(0)
-                                                        Check_Uso_Clotoidi(i + 1, myNodonodo, lunghezza_clotoide, spiral_in.A, file)
+                                                        spiral_in = entita_successiva(0)
+                                                        Check_Uso_Clotoidi(i + 1, myNodonodo, parametro_A_clotoide, spiral_in.A, file)
                                                     Case AlignmentEntityType.SpiralCurveSpiral
                                                         'SpiralOut A relativo alla SpiralIn (cambio di curvatura) con stessa V di progetto
                                                         Dim spiral_in As AlignmentSubEntitySpiral
-                                                        spiral_in = SubCurve(0)
-                                                        Check_Uso_Clotoidi(i + 1, myNodonodo, lunghezza_clotoide, spiral_in.A, file)
+                                                        spiral_in = entita_successiva(0)
+                                                        Check_Uso_Clotoidi(i + 1, myNodonodo, parametro_A_clotoide, spiral_in.A, file)
                                                     ' For these two types the nodes above are still
                                                     ' added, but no A ratio is checked.
                                                     Case AlignmentEntityType.SpiralLineSpiral
@@ -1283,7 +1283,7 @@ Partial Public Class VerificaNormativa
                                     Dim prima_spirale As AlignmentSubEntitySpiral
                                     Dim seconda_spirale As AlignmentSubEntitySpiral
                                     Dim num_subentities As Integer
-                                    Dim Superelevazione As Double
+                                    Dim Vel_inizio_entita As Double
 
                                     'dichiarazione delle due possibili definizioni
                                     Dim use_selected_sss As Boolean = True
@@ -1309,10 +1309,10 @@ Partial Public Class VerificaNormativa
 
                                         End Try
 
-                                        ' Superelevazione here holds the design speed at the
+                                        ' Vel_inizio_entita here holds the design speed at the
                                         ' entity's start station. It is the starting value of sel
                                         ' when the first spiral is not a clothoid.
-                                        Superelevazione = cur_velprg
+                                        Vel_inizio_entita = cur_velprg
 
                                         use_selected_sss = True
                                     Catch ex As System.Exception
@@ -1331,12 +1331,12 @@ Partial Public Class VerificaNormativa
 
                                         End Try
 
-                                        Superelevazione = cur_velprg
+                                        Vel_inizio_entita = cur_velprg
 
                                         use_selected_sss = False
                                     End Try
 
-                                    Dim sel As Double = Superelevazione
+                                    Dim sel As Double = Vel_inizio_entita
 
                                     ' sel is replaced by the speed over the spiral's own stations
                                     ' only when the spiral is a clothoid and calcolaVelMax
@@ -1360,7 +1360,7 @@ Partial Public Class VerificaNormativa
                                     If (use_selected_sss) Then
                                         ' The middle part is always numbered .2, and the check
                                         ' used depends on which cast succeeded above.
-                                        Verifica_sTs2(i, ".2", selected_sss, myPalette.TreeView1.Nodes, file)
+                                        Verifica_sTs_ParteCentrale(i, ".2", selected_sss, myPalette.TreeView1.Nodes, file)
                                     Else
                                         Verifica_sCs(i, ".2", selected_sssDA, myPalette.TreeView1.Nodes, file)
                                     End If
@@ -1389,7 +1389,7 @@ Partial Public Class VerificaNormativa
                                     Dim selected_sssDA As AlignmentSCS = Nothing
                                     Dim prima_spirale As AlignmentSubEntitySpiral
                                     Dim num_subentities As Integer
-                                    Dim Superelevazione As Double
+                                    Dim Vel_inizio_entita As Double
 
                                     'dichiarazione delle due possibili definizioni
                                     Dim use_selected_sss As Boolean = True
@@ -1408,7 +1408,7 @@ Partial Public Class VerificaNormativa
 
                                         End Try
 
-                                        Superelevazione = cur_velprg
+                                        Vel_inizio_entita = cur_velprg
 
                                         use_selected_sss = True
                                     Catch ex As System.Exception
@@ -1427,12 +1427,12 @@ Partial Public Class VerificaNormativa
 
                                         End Try
 
-                                        Superelevazione = cur_velprg
+                                        Vel_inizio_entita = cur_velprg
 
                                         use_selected_sss = False
                                     End Try
 
-                                    Dim sel As Double = Superelevazione
+                                    Dim sel As Double = Vel_inizio_entita
 
                                     If (prima_spirale.SpiralDefinition = SpiralDefinitionType.Clothoid) Then
                                         'calcola la velocita' di progetto
@@ -1450,7 +1450,7 @@ Partial Public Class VerificaNormativa
 
                                     'operazione speciale di lettura della parte successiva
                                     If (use_selected_sss) Then
-                                        Verifica_sTs3(i, ".2", selected_sss, myPalette.TreeView1.Nodes, file)
+                                        Verifica_sTs_ParteSuccessiva(i, ".2", selected_sss, myPalette.TreeView1.Nodes, file)
                                     Else
                                         Verifica_sCs(i, ".2", selected_sssDA, myPalette.TreeView1.Nodes, file)
                                     End If

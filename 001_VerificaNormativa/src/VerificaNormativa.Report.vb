@@ -35,7 +35,7 @@ Partial Public Class VerificaNormativa
         Dim prevArc As AlignmentArc
         Dim nextArc As AlignmentArc
 
-        Dim prevSpiral As AlignmentSpiral
+        Dim currentSpiral As AlignmentSpiral
 
         Dim prevSCS As AlignmentSCS
         Dim nextSCS As AlignmentSCS
@@ -51,7 +51,7 @@ Partial Public Class VerificaNormativa
         Dim ultimoSegmento As Object
 
         Dim myNode As System.Windows.Forms.TreeNode
-        Dim isDiagServ As Boolean
+        Dim paletteEsisteGia As Boolean
 
         ' m_Alignment is used right after this call for the criteria file and XDATA, so it has to
         ' be set by this point.
@@ -80,7 +80,7 @@ Partial Public Class VerificaNormativa
         ' ================================================================
         '      Cerco se è stato creato il Diagramma delle Velocità
         ' ================================================================
-        isDiagServ = FormRisultatiAnalisi_Prepara()
+        paletteEsisteGia = FormRisultatiAnalisi_Prepara()
 
         Dim myForm As FormTipodiStrada = New FormTipodiStrada
 
@@ -622,15 +622,15 @@ Partial Public Class VerificaNormativa
                             ' RE_ARC clotoide in Entrata
                             Try
 
-                                prevSpiral = CType(currentEntity, AlignmentSpiral)
-                                aParam = prevSpiral.A
-                                If (prevSpiral.SpiralDefinition = Autodesk.Civil.SpiralType.Clothoid) Then
+                                currentSpiral = CType(currentEntity, AlignmentSpiral)
+                                aParam = currentSpiral.A
+                                If (currentSpiral.SpiralDefinition = Autodesk.Civil.SpiralType.Clothoid) Then
                                     ' The two Verifica_Clotoide calls pass the speed in different
                                     ' argument positions and so use different signatures. Keep
                                     ' each order as it is when editing.
-                                    Verifica_Clotoide(movSegmento, "", prevSpiral, myPalette.TreeView1.Nodes, myWriter, VelClotoide)
+                                    Verifica_Clotoide(movSegmento, "", currentSpiral, myPalette.TreeView1.Nodes, myWriter, VelClotoide)
                                 Else
-                                    Not_A_Clothoid(movSegmento, "", prevSpiral, myPalette.TreeView1.Nodes, myWriter)
+                                    Not_A_Clothoid(movSegmento, "", currentSpiral, myPalette.TreeView1.Nodes, myWriter)
                                 End If
 
                             Catch
@@ -914,7 +914,7 @@ Partial Public Class VerificaNormativa
 
                             ' adesso analisiamo le relazioni tra SUB entity (SUB_ent=2)
                             If (actIsSTS) Then ' se è un segmento STS
-                                Verifica_sTs2(movSegmento, ".2", actSTS, myPalette.TreeView1.Nodes, myWriter)
+                                Verifica_sTs_ParteCentrale(movSegmento, ".2", actSTS, myPalette.TreeView1.Nodes, myWriter)
                             Else
                                 Verifica_sCs(movSegmento, ".2", actSCS, myPalette.TreeView1.Nodes, myWriter)
                             End If
@@ -995,21 +995,21 @@ Partial Public Class VerificaNormativa
 
                             ' adesso analisiamo le relazioni tra SUB entity (SUB_ent=2)
                             If (actIsSTS) Then ' se è un segmento STS
-                                Verifica_sTs3(movSegmento, ".2", actSTS, myPalette.TreeView1.Nodes, myWriter)
+                                Verifica_sTs_ParteSuccessiva(movSegmento, ".2", actSTS, myPalette.TreeView1.Nodes, myWriter)
                             Else
                                 Verifica_sCs(movSegmento, ".2", actSCS, myPalette.TreeView1.Nodes, myWriter)
                             End If
 
 
                         Case Else
-                            Dim descriptiope As String = "Tipo de elemnento no compatible: [" & currentEntity.GetType.ToString & " (" & currentEntity.EntityType & ")]"
+                            Dim descrizioneTipo As String = "Tipo de elemnento no compatible: [" & currentEntity.GetType.ToString & " (" & currentEntity.EntityType & ")]"
                             myWriter.WriteLine()
-                            myWriter.WriteLine("ID=" & movSegmento + 1 & descriptiope)
+                            myWriter.WriteLine("ID=" & movSegmento + 1 & descrizioneTipo)
 
                             ' aggiungo un ramo all'albero
                             myNode = myPalette.TreeView1.Nodes.Add( _
                              Convert.ToString(movSegmento + 1), _
-                             (movSegmento + 1 & " -" & descriptiope))
+                             (movSegmento + 1 & " -" & descrizioneTipo))
 
                             ' DirectCast throws if the entity is not an AlignmentCurve, and that
                             ' exception ends the run through the outer Catch. Unsupported elements
@@ -1031,7 +1031,7 @@ Partial Public Class VerificaNormativa
 
                 ' The results form is shown here only when FormRisultatiAnalisi_Prepara returned
                 ' False.
-                If Not isDiagServ Then
+                If Not paletteEsisteGia Then
                     FormRisultatiAnalisi_Mostra()
                 End If
 

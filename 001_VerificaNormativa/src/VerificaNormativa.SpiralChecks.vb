@@ -254,7 +254,7 @@ Partial Public Class VerificaNormativa
     ''' flagged for a manual check. If the spirals cannot be read, the method falls back to listing
     ''' the tangent. With fewer than two sub-entities nothing is written.
     ''' </summary>
-    Private Sub Verifica_sTs2(ByVal i As Object, ByVal subelement As String, ByVal osTs As Autodesk.Civil.DatabaseServices.AlignmentSTS,
+    Private Sub Verifica_sTs_ParteCentrale(ByVal i As Object, ByVal subelement As String, ByVal osTs As Autodesk.Civil.DatabaseServices.AlignmentSTS,
                                  ByVal tree As TreeNodeCollection, ByVal writer As System.IO.StreamWriter)
 
         'Wenn es gibt einen Problem bei der gerechnet
@@ -313,7 +313,7 @@ Partial Public Class VerificaNormativa
         End If
     End Sub
 
-    Private Sub Verifica_sTs3(ByVal i As Object, ByVal subelement As String, ByVal osTs As Autodesk.Civil.DatabaseServices.AlignmentSTS,
+    Private Sub Verifica_sTs_ParteSuccessiva(ByVal i As Object, ByVal subelement As String, ByVal osTs As Autodesk.Civil.DatabaseServices.AlignmentSTS,
                                  ByVal tree As TreeNodeCollection, ByVal writer As System.IO.StreamWriter)
 
         'Wenn es gibt einen Problem bei der gerechnet

@@ -384,18 +384,18 @@ Partial Public Class VerificaNormativa
     ''' Formats a station in metres as km+mmm.cc.
     ''' </summary>
     Public Function ScriviProgressiva(ByVal p As Double) As String
-        Dim ctmp As String
+        Dim cifreMetri As String
 
         Dim progCKm As Double = p / 1000
         ' Builds the metre part from the fractional kilometres and pads it with zeros. For p =
         ' 1500, the fraction 0.5 becomes "5" + "00000", giving "1+500.00" ("-1+500.00" for -1500).
         ' For p = 3000, the fraction prints as "0", giving "3+000.00". The fraction is written
         ' with a point whatever the culture, and never in exponent form (1000.05 gives "1+000.05").
-        ctmp = Abs(progCKm - Truncate(progCKm)).ToString("0.###############", Globalization.CultureInfo.InvariantCulture).Replace("0.", "") & "00000"
+        cifreMetri = Abs(progCKm - Truncate(progCKm)).ToString("0.###############", Globalization.CultureInfo.InvariantCulture).Replace("0.", "") & "00000"
         If p >= 0 Then
-            Return Convert.ToString(System.Math.Abs(System.Math.Truncate(progCKm))) & "+" & ctmp.Substring(0, 3) & "." & ctmp.Substring(3, 2)
+            Return Convert.ToString(System.Math.Abs(System.Math.Truncate(progCKm))) & "+" & cifreMetri.Substring(0, 3) & "." & cifreMetri.Substring(3, 2)
         Else
-            Return "-" & Convert.ToString(System.Math.Abs(System.Math.Truncate(progCKm))) & "+" & ctmp.Substring(0, 3) & "." & ctmp.Substring(3, 2)
+            Return "-" & Convert.ToString(System.Math.Abs(System.Math.Truncate(progCKm))) & "+" & cifreMetri.Substring(0, 3) & "." & cifreMetri.Substring(3, 2)
         End If
     End Function
 

@@ -18,7 +18,7 @@ namespace CIVIL_FFCC_FENROVEL.C3DUtils
             {
                     Alignment align = tr.GetObject(alignId, OpenMode.ForRead) as Alignment;
 
-                    if (align.AlignmentType == AlignmentType.Railway)
+                    if (align.AlignmentType == AlignmentType.Rail)
                     {
                         isRail = true;
                     }

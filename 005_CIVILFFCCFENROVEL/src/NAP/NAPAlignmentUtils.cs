@@ -89,7 +89,7 @@ namespace CIVIL_FFCC_FENROVEL.NAP
                             });
                             N++;
                             break;
-                        case AlignmentEntityType.Scs:
+                        case AlignmentEntityType.SpiralCurveSpiral:
                             AlignmentSCS scs = entity as AlignmentSCS;
                             // Entrada de clotoide
                             AlignmentSubEntitySpiral SpiralIn = scs.SpiralIn;

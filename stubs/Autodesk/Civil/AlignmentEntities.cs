@@ -27,8 +27,6 @@ namespace Autodesk.Civil.DatabaseServices
         SpiralCurve = 264, CurveSpiral = 265, SpiralSpiralCurveSpiralSpiral = 266, MultipleSegments = 267,
         SpiralCurveSpiralCurveSpiral = 268, SpiralCurveSpiralSpiralCurveSpiral = 269, SpiralSpiral = 270, SpiralSpiralCurve = 271,
         CurveSpiralSpiral = 272, CurveLineCurve = 273, CurveReverseCurve = 274, CurveCurveReverseCurve = 275, SpiralCurveSpiralSpiral = 276,
-        /// <summary>The same value as SpiralCurveSpiral, under the name some callers use.</summary>
-        Scs = 260,
     }
 
     public enum AlignmentSubEntityType { Line = 0, Arc = 1, Spiral = 2 }

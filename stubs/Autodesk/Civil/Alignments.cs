@@ -31,8 +31,6 @@ namespace Autodesk.Civil.DatabaseServices
     public enum AlignmentType
     {
         Centerline = 1, Offset = 2, CurbReturn = 3, Utility = 4, Rail = 5,
-        /// <summary>The same value as Rail, under the name some callers use.</summary>
-        Railway = 5,
     }
 
     [Flags]

@@ -42,18 +42,18 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                         return -1.0;
                     }
                 }
-                int ids = alignment.Entities.FirstEntity;
-                int idf = alignment.Entities.LastEntity;
-                int ne = 1;
+                int entityId = alignment.Entities.FirstEntity;
+                int lastEntityId = alignment.Entities.LastEntity;
+                int entityNumber = 1;
                 while (true)
                 {
-                    AlignmentEntity entity = alignment.Entities.EntityAtId(ids);
+                    AlignmentEntity entity = alignment.Entities.EntityAtId(entityId);
                     switch (entity.EntityType)
                     {
                         case AlignmentEntityType.Line:
                             AlignmentLine line = entity as AlignmentLine;
                             data.Add(new string[]
-                            {       ne.ToString(),
+                            {       entityNumber.ToString(),
                                     "RECT",
                                     string.Format("{0:#,0.000}",line.Length),
                                     string.Format("{0:#,0.000}",line.StartStation),
@@ -64,12 +64,12 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                     string.Format("{0:#,0.0000}",getAzimut(line.StartPoint.X, line.StartPoint.Y)),
                                     "",
                             });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                         case AlignmentEntityType.Arc:
                             AlignmentArc arc = entity as AlignmentArc;
                             data.Add(new string[]
-                                {       ne.ToString(),
+                                {       entityNumber.ToString(),
                                         "CURV",
                                         string.Format("{0:#,0.000}",arc.Length),
                                         string.Format("{0:#,0.000}",arc.StartStation),
@@ -80,12 +80,12 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                         string.Format("{0:#,0.0000}",getAzimut(arc.StartPoint.X, arc.StartPoint.Y)),
                                         string.Format("{0:#,0.0000}",getCant(.5* arc.StartStation + .5*arc.EndStation)),
                                 });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                         case AlignmentEntityType.Spiral:
                             AlignmentSpiral spi = entity as AlignmentSpiral;
                             data.Add(new string[]
-                                {       ne.ToString(),
+                                {       entityNumber.ToString(),
                                         "CLOT",
                                         string.Format("{0:#,0.000}",spi.Length),
                                         string.Format("{0:#,0.000}",spi.StartStation),
@@ -96,13 +96,13 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                         string.Format("{0:#,0.0000}",getAzimut(spi.StartPoint.X, spi.StartPoint.Y)),
                                         ""
                                 });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                         case AlignmentEntityType.SpiralCurveSpiral:
                             AlignmentSCS scs = entity as AlignmentSCS;
                             AlignmentSubEntitySpiral spi1 = scs.SpiralIn;
                             data.Add(new string[]
-                                {       ne.ToString(),
+                                {       entityNumber.ToString(),
                                         "CLOT",
                                         string.Format("{0:#,0.000}",spi1.Length),
                                         string.Format("{0:#,0.000}",spi1.StartStation),
@@ -113,10 +113,10 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                         string.Format("{0:#,0.0000}",getAzimut(spi1.StartPoint.X, spi1.StartPoint.Y)),
                                         ""
                                 });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             AlignmentSubEntityArc arc1 = scs.Arc;
                             data.Add(new string[]
-                                {       ne.ToString(),
+                                {       entityNumber.ToString(),
                                         "CURV",
                                         string.Format("{0:#,0.000}",arc1.Length),
                                         string.Format("{0:#,0.000}",arc1.StartStation),
@@ -127,10 +127,10 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                         string.Format("{0:#,0.0000}",getAzimut(arc1.StartPoint.X, arc1.StartPoint.Y)),
                                         string.Format("{0:#,0.0000}",getCant(.5* arc1.StartStation + .5*arc1.EndStation)),
                                 });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             AlignmentSubEntitySpiral spi2 = scs.SpiralOut;
                             data.Add(new string[]
-                                {       ne.ToString(),
+                                {       entityNumber.ToString(),
                                         "CLOT",
                                         string.Format("{0:#,0.000}",spi2.Length),
                                         string.Format("{0:#,0.000}",spi2.StartStation),
@@ -141,15 +141,15 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                         string.Format("{0:#,0.0000}",getAzimut(spi2.StartPoint.X, spi2.StartPoint.Y)),
                                         ""
                                 });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                         default:
                             res = RESULT.UNKOWN_ENTITY;
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                     }
-                    if (ids == idf) break;
-                    ids = entity.EntityAfter;
+                    if (entityId == lastEntityId) break;
+                    entityId = entity.EntityAfter;
 
                 }
                 accTrans.Commit();
@@ -179,20 +179,20 @@ namespace CIVIL_FFCC_FENROVEL.Reports
 
                 string getEntityType(double sta)
                 {
-                    AlignmentEntityType tt = alignment.Entities.EntityAtStation(sta).EntityType;
-                    if (tt == AlignmentEntityType.Line)
+                    AlignmentEntityType entityType = alignment.Entities.EntityAtStation(sta).EntityType;
+                    if (entityType == AlignmentEntityType.Line)
                     {
                         return "RECT";
                     }
-                    if (tt == AlignmentEntityType.Arc)
+                    if (entityType == AlignmentEntityType.Arc)
                     {
                         return "CIRC";
                     }
-                    if (tt == AlignmentEntityType.Spiral)
+                    if (entityType == AlignmentEntityType.Spiral)
                     {
                         return "CLOT";
                     }
-                    if (tt == AlignmentEntityType.SpiralCurveSpiral)
+                    if (entityType == AlignmentEntityType.SpiralCurveSpiral)
                     {
                         AlignmentEntity entity = alignment.Entities.EntityAtStation(sta);
                         AlignmentSubEntityArc arc = (entity as AlignmentSCS).Arc;
@@ -222,9 +222,9 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                 }
                 foreach (Station station in listStation)
                 {
-                    double subs = station.RawStation;
-                    double correctedSubs = (subs != alignment.StartingStation) ? subs - 0.001 : subs;
-                    double radio = alignment.GetInstantaneousRadius(correctedSubs);
+                    double rawStation = station.RawStation;
+                    double correctedStation = (rawStation != alignment.StartingStation) ? rawStation - 0.001 : rawStation;
+                    double radio = alignment.GetInstantaneousRadius(correctedStation);
                     data.Add(new string[]
                     {
                         string.Format("{0:#,0.000}",station.RawStation),

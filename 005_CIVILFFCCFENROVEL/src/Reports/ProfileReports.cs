@@ -21,18 +21,18 @@ namespace CIVIL_FFCC_FENROVEL.Reports
             using (Transaction accTrans = acCurDb.TransactionManager.StartTransaction())
             {
                 Profile profile = accTrans.GetObject(profileId, OpenMode.ForRead) as Profile;
-                uint ids = profile.Entities.FirstEntity;
-                uint idf = profile.Entities.LastEntity;
-                uint ne = 1;
+                uint entityId = profile.Entities.FirstEntity;
+                uint lastEntityId = profile.Entities.LastEntity;
+                uint entityNumber = 1;
                 while (true)
                 {
-                    ProfileEntity entity = profile.Entities.EntityAtId(ids);
+                    ProfileEntity entity = profile.Entities.EntityAtId(entityId);
                     switch (entity.EntityType)
                     {
                         case ProfileEntityType.Tangent:
                             ProfileTangent tangente = entity as ProfileTangent;
                             data.Add(new string[]
-                            {       ne.ToString(),
+                            {       entityNumber.ToString(),
                                     tangente.Grade>0 ? "RAMP" : "PEND",
                                     string.Format("{0:#,0.000}",tangente.Length),
                                     string.Format("{0:#,0.000}",tangente.Grade),
@@ -45,12 +45,12 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                     "",
                                     ""
                             });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                         case ProfileEntityType.ParabolaSymmetric:
                             ProfileParabolaSymmetric symparab = entity as ProfileParabolaSymmetric;
                             data.Add(new string[]
-                            {       ne.ToString(),
+                            {       entityNumber.ToString(),
                                     "ACUER",
                                     symparab.Length.ToString(),
                                     "",
@@ -63,12 +63,12 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                     string.Format("{0:#,0.000}",symparab.EndStation),
                                     string.Format("{0:#,0.000}",symparab.EndElevation),
                             });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                         case ProfileEntityType.ParabolaAsymmetric:
                             ProfileParabolaAsymmetric asymParab = entity as ProfileParabolaAsymmetric;
                             data.Add(new string[]
-                                {       ne.ToString(),
+                                {       entityNumber.ToString(),
                                         "ACUER",
                                         string.Format("{0:#,0.000}",asymParab.Length),
                                         "",
@@ -81,12 +81,12 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                         string.Format("{0:#,0.000}",asymParab.EndStation),
                                         string.Format("{0:#,0.000}",asymParab.EndElevation),
                                 });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                         case ProfileEntityType.Circular:
                             ProfileCircular arc = entity as ProfileCircular;
                             data.Add(new string[]
-                                {       ne.ToString(),
+                                {       entityNumber.ToString(),
                                         "ACUER",
                                         string.Format("{0:#,0.000}",arc.Length),
                                         "",
@@ -99,11 +99,11 @@ namespace CIVIL_FFCC_FENROVEL.Reports
                                         string.Format("{0:#,0.000}",arc.EndStation),
                                         string.Format("{0:#,0.000}",arc.EndElevation),
                                 });
-                            ne = ne + 1;
+                            entityNumber = entityNumber + 1;
                             break;
                     }
-                    if (ids == idf) break;
-                    ids = entity.EntityAfter;
+                    if (entityId == lastEntityId) break;
+                    entityId = entity.EntityAfter;
                 }
                 accTrans.Commit();
             }
@@ -111,7 +111,7 @@ namespace CIVIL_FFCC_FENROVEL.Reports
             return new Tuple<RESULT, List<string[]>>(res, data);
         }
         #endregion
-        #region Report by stationges
+        #region Report by stations
 
         public static Tuple<RESULT, List<string[]>> ProfileReportByStations(Profile profile, Profile terrain, bool hasGrade, double interval = 20)
         {

@@ -15,7 +15,7 @@ namespace CIVIL_FFCC_FENROVEL.C3DUtils
             geometry.RemoveAt(0);
             geometry.RemoveAt(geometry.Count - 1);
 
-            return full.Union(geometry.ToList()).ToList().OrderBy(item => item.RawStation).ToList();
+            return full.Union(geometry).OrderBy(item => item.RawStation).ToList();
         }
 
         public static List<Station> GetGeometry(Alignment alignment)

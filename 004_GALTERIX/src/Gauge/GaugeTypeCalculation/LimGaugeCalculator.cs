@@ -123,40 +123,40 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
 
                 var Sign = y0 < 0.5 ? 1 : 1.2;
 
-                var ktqd = new double[] { Dvia, DBG, DBC, DBsu, DBca, Dosci, Sign };
-                var kjti = _daCalculator.Get_J(ktqd);
+                var terms = new double[] { Dvia, DBG, DBC, DBsu, DBca, Dosci, Sign };
+                var jLeft = _daCalculator.Get_J(terms);
 
-                ktqd[5] = Dosca;
-                var rvrd = _daCalculator.Get_J(ktqd);
+                terms[5] = Dosca;
+                var jRight = _daCalculator.Get_J(terms);
 
                 if (i == gaugeShape.NumPoints - 1)
                 {
-                    gaugeShape.LeftCoordinates[2, i] = x0 + Si + kjti[2];
-                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + rvrd[2];
+                    gaugeShape.LeftCoordinates[2, i] = x0 + Si + jLeft[2];
+                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + jRight[2];
 
-                    gaugeShape.LeftCoordinates[4, i] = x0 + Si + kjti[4];
-                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + rvrd[4];
+                    gaugeShape.LeftCoordinates[4, i] = x0 + Si + jLeft[4];
+                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + jRight[4];
 
-                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + kjti[2];
-                    gaugeShape.RightCoordinates[6, i] = x0 + Sa + rvrd[2];
+                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + jLeft[2];
+                    gaugeShape.RightCoordinates[6, i] = x0 + Sa + jRight[2];
 
-                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + kjti[4];
-                    gaugeShape.RightCoordinates[8, i] = x0 + Sa + rvrd[4];
+                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + jLeft[4];
+                    gaugeShape.RightCoordinates[8, i] = x0 + Sa + jRight[4];
                 }
 
                 else
                 {
-                    gaugeShape.LeftCoordinates[2, i] = x0 + Si - isRight * Dqi + kjti[1];
-                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + isRight * Dqi + rvrd[1];
+                    gaugeShape.LeftCoordinates[2, i] = x0 + Si - isRight * Dqi + jLeft[1];
+                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + isRight * Dqi + jRight[1];
 
-                    gaugeShape.LeftCoordinates[4, i] = x0 + Si - isRight * Dqi + kjti[3];
-                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + isRight * Dqi + rvrd[3];
+                    gaugeShape.LeftCoordinates[4, i] = x0 + Si - isRight * Dqi + jLeft[3];
+                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + isRight * Dqi + jRight[3];
 
-                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + isRight * Dqd + kjti[1];
-                    gaugeShape.RightCoordinates[6, i] = x0 + Sa - isRight * Dqd + rvrd[1];
+                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + isRight * Dqd + jLeft[1];
+                    gaugeShape.RightCoordinates[6, i] = x0 + Sa - isRight * Dqd + jRight[1];
 
-                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + isRight * Dqd + kjti[3];
-                    gaugeShape.RightCoordinates[8, i] = x0 + Sa - isRight * Dqd + rvrd[3];
+                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + isRight * Dqd + jLeft[3];
+                    gaugeShape.RightCoordinates[8, i] = x0 + Sa - isRight * Dqd + jRight[3];
                 }
             }
         }
@@ -185,55 +185,55 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
 
                 var Sign = y0 < 0.5 ? 1 : 1.2;
 
-                var ia = new double[] { DHGN, DHGCi, DHGCa, DHsu, DHca, DHosci, Sign };
-                var riOa = _daCalculator.Get_V(ia);
+                var terms = new double[] { DHGN, DHGCi, DHGCa, DHsu, DHca, DHosci, Sign };
+                var vLeft = _daCalculator.Get_V(terms);
 
-                ia[5] = DHosca;
-                var aa = _daCalculator.Get_V(ia);
+                terms[5] = DHosca;
+                var vRight = _daCalculator.Get_V(terms);
 
                 if (i == 0)
                 {
-                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + isRight * DHPTI + riOa[1];
-                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV - isRight * DHPTI + aa[2];
+                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + isRight * DHPTI + vLeft[1];
+                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV - isRight * DHPTI + vRight[2];
 
-                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + isRight * DHPTI + riOa[5];
-                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV - isRight * DHPTI + aa[6];
+                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + isRight * DHPTI + vLeft[5];
+                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV - isRight * DHPTI + vRight[6];
 
-                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV - isRight * DHPTD + riOa[1];
-                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + isRight * DHPTD + aa[2];
+                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV - isRight * DHPTD + vLeft[1];
+                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + isRight * DHPTD + vRight[2];
 
-                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV - isRight * DHPTD + riOa[5];
-                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + isRight * DHPTD + aa[6];
+                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV - isRight * DHPTD + vLeft[5];
+                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + isRight * DHPTD + vRight[6];
                 }
 
                 else if (i == gaugeShape.NumPoints - 1)
                 {
-                    gaugeShape.LeftCoordinates[3, i] = y0 - DHRV - riOa[3];
-                    gaugeShape.RightCoordinates[3, i] = y0 - DHRV - aa[4];
+                    gaugeShape.LeftCoordinates[3, i] = y0 - DHRV - vLeft[3];
+                    gaugeShape.RightCoordinates[3, i] = y0 - DHRV - vRight[4];
 
-                    gaugeShape.LeftCoordinates[5, i] = y0 - DHRV - riOa[7];
-                    gaugeShape.RightCoordinates[5, i] = y0 - DHRV - aa[8];
+                    gaugeShape.LeftCoordinates[5, i] = y0 - DHRV - vLeft[7];
+                    gaugeShape.RightCoordinates[5, i] = y0 - DHRV - vRight[8];
 
-                    gaugeShape.LeftCoordinates[7, i] = y0 - DHRV - riOa[3];
-                    gaugeShape.RightCoordinates[7, i] = y0 - DHRV - aa[4];
+                    gaugeShape.LeftCoordinates[7, i] = y0 - DHRV - vLeft[3];
+                    gaugeShape.RightCoordinates[7, i] = y0 - DHRV - vRight[4];
 
-                    gaugeShape.LeftCoordinates[9, i] = y0 - DHRV - riOa[7];
-                    gaugeShape.RightCoordinates[9, i] = y0 - DHRV - aa[8];
+                    gaugeShape.LeftCoordinates[9, i] = y0 - DHRV - vLeft[7];
+                    gaugeShape.RightCoordinates[9, i] = y0 - DHRV - vRight[8];
                 }
 
                 else
                 {
-                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + riOa[3];
-                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV + aa[4];
+                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + vLeft[3];
+                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV + vRight[4];
 
-                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + riOa[7];
-                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV + aa[8];
+                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + vLeft[7];
+                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV + vRight[8];
 
-                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV + riOa[3];
-                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + aa[4];
+                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV + vLeft[3];
+                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + vRight[4];
 
-                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV + riOa[7];
-                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + aa[8];
+                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV + vLeft[7];
+                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + vRight[8];
                 }
             }
         }

@@ -68,7 +68,7 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
 
         public void Get_B(GaugeShape gaugeShape, GaugeOptions gaugeOptions)
         {
-            var isRight = !gaugeOptions.isLine ? 1 : 0;
+            var inCurve = !gaugeOptions.isLine ? 1 : 0;
 
             for (int i = 0; i < gaugeShape.NumPoints; i++)
             {
@@ -118,24 +118,24 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
 
                 else
                 {
-                    gaugeShape.LeftCoordinates[2, i] = x0 + Si - isRight * Dqi + jLeft[1] + 0.20;
-                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + isRight * Dqi + jRight[1] + 0.20;
+                    gaugeShape.LeftCoordinates[2, i] = x0 + Si - inCurve * Dqi + jLeft[1] + 0.20;
+                    gaugeShape.RightCoordinates[2, i] = x0 + Sa + inCurve * Dqi + jRight[1] + 0.20;
 
-                    gaugeShape.LeftCoordinates[4, i] = x0 + Si - isRight * Dqi + jLeft[3] + 0.20;
-                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + isRight * Dqi + jRight[3] + 0.20;
+                    gaugeShape.LeftCoordinates[4, i] = x0 + Si - inCurve * Dqi + jLeft[3] + 0.20;
+                    gaugeShape.RightCoordinates[4, i] = x0 + Sa + inCurve * Dqi + jRight[3] + 0.20;
 
-                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + isRight * Dqd + jLeft[1] + 0.20;
-                    gaugeShape.RightCoordinates[6, i] = x0 + Sa - isRight * Dqd + jRight[1] + 0.20;
+                    gaugeShape.LeftCoordinates[6, i] = x0 + Si + inCurve * Dqd + jLeft[1] + 0.20;
+                    gaugeShape.RightCoordinates[6, i] = x0 + Sa - inCurve * Dqd + jRight[1] + 0.20;
 
-                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + isRight * Dqd + jLeft[3] + 0.20;
-                    gaugeShape.RightCoordinates[8, i] = x0 + Sa - isRight * Dqd + jRight[3] + 0.20;
+                    gaugeShape.LeftCoordinates[8, i] = x0 + Si + inCurve * Dqd + jLeft[3] + 0.20;
+                    gaugeShape.RightCoordinates[8, i] = x0 + Sa - inCurve * Dqd + jRight[3] + 0.20;
                 }
             }
         }
 
         public void Get_H(GaugeShape gaugeShape, GaugeOptions gaugeOptions)
         {
-            var isRight = !gaugeOptions.isLine ? 1 : 0;
+            var inCurve = !gaugeOptions.isLine ? 1 : 0;
 
             for (var i = 0; i < gaugeShape.NumPoints; i++)
             {
@@ -165,17 +165,17 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
 
                 if (System.Math.Abs(y0 - 4.7) < 1e-9)
                 {
-                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + isRight * DHPTI + vLeft[1] + 0.15;
-                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV - isRight * DHPTI + vRight[2] + 0.15;
+                    gaugeShape.LeftCoordinates[3, i] = y0 + DHRV + inCurve * DHPTI + vLeft[1] + 0.15;
+                    gaugeShape.RightCoordinates[3, i] = y0 + DHRV - inCurve * DHPTI + vRight[2] + 0.15;
 
-                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + isRight * DHPTI + vLeft[5] + 0.15;
-                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV - isRight * DHPTI + vRight[6] + 0.15;
+                    gaugeShape.LeftCoordinates[5, i] = y0 + DHRV + inCurve * DHPTI + vLeft[5] + 0.15;
+                    gaugeShape.RightCoordinates[5, i] = y0 + DHRV - inCurve * DHPTI + vRight[6] + 0.15;
 
-                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV - isRight * DHPTD + vLeft[1] + 0.15;
-                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + isRight * DHPTD + vRight[2] + 0.15;
+                    gaugeShape.LeftCoordinates[7, i] = y0 + DHRV - inCurve * DHPTD + vLeft[1] + 0.15;
+                    gaugeShape.RightCoordinates[7, i] = y0 + DHRV + inCurve * DHPTD + vRight[2] + 0.15;
 
-                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV - isRight * DHPTD + vLeft[5] + 0.15;
-                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + isRight * DHPTD + vRight[6] + 0.15;
+                    gaugeShape.LeftCoordinates[9, i] = y0 + DHRV - inCurve * DHPTD + vLeft[5] + 0.15;
+                    gaugeShape.RightCoordinates[9, i] = y0 + DHRV + inCurve * DHPTD + vRight[6] + 0.15;
                 }
 
                 else if (y0 <= 0.4)

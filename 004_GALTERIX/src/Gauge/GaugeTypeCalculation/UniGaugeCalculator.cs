@@ -11,17 +11,12 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
         {
             var J = new double[5];
 
-            var Sign = p[6];
-            var sign = Sign;
-
             J[1] = p[0] + p[1] + p[2] + p[3] + p[4] + p[5];
             J[2] = p[0] + p[1];
 
-            var a = p[0] - p[1] - p[2] - p[3] - p[4] - p[5];
-            J[3] = a;
+            J[3] = p[0] - p[1] - p[2] - p[3] - p[4] - p[5];
 
-            a = p[0] - p[1];
-            J[4] = a;
+            J[4] = p[0] - p[1];
 
             return J;
         }
@@ -29,9 +24,6 @@ namespace GALTERIX.Gauge.GaugeTypeCalculation
         public double[] Get_V(double[] p)
         {
             var V = new double[9];
-
-            var Sign = p[6];
-            var sign = Sign;
 
             var a1 = p[1] < 0 ? p[1] : 0;
             var a2 = p[1] > 0 ? p[1] : 0;

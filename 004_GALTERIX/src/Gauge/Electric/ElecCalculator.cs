@@ -34,11 +34,11 @@ namespace GALTERIX.Gauge.Electric
             {
                 // Arguments
                 double h = _gaugeShape.LeftCoordinates[1, i];
-                double a0 = _baseCalculator.Get_Tvia(_gaugeOptions.TrackType);
-                double a1 = _baseCalculator.Get_DBG(_gaugeOptions.GaugeShapeType, h, _gaugeOptions.TrackType, _gaugeOptions.Velocity);
-                double a2 = _baseCalculator.Get_DBC2(_gaugeOptions.GaugeShapeType, h, _gaugeOptions.TrackType, _gaugeOptions.Velocity);
-                double a3 = _baseCalculator.Get_DBsu(_gaugeOptions.GaugeShapeType, h);
-                double a4 = _baseCalculator.Get_DBca(_gaugeOptions.GaugeShapeType, h);
+                double tvia = _baseCalculator.Get_Tvia(_gaugeOptions.TrackType);
+                double dbg = _baseCalculator.Get_DBG(_gaugeOptions.GaugeShapeType, h, _gaugeOptions.TrackType, _gaugeOptions.Velocity);
+                double dbc = _baseCalculator.Get_DBC2(_gaugeOptions.GaugeShapeType, h, _gaugeOptions.TrackType, _gaugeOptions.Velocity);
+                double dbsu = _baseCalculator.Get_DBsu(_gaugeOptions.GaugeShapeType, h);
+                double dbca = _baseCalculator.Get_DBca(_gaugeOptions.GaugeShapeType, h);
                 double epoeu = i == 0 ? epo : epu;
                 // Sobreanchos mecanicos
                 double qi = _elecCalculator.Get_qi(h, _gaugeOptions);
@@ -47,7 +47,7 @@ namespace GALTERIX.Gauge.Electric
                 double dosci = _elecCalculator.Get_Dosci(h, _gaugeOptions.TrackType, _gaugeOptions.TrackState);
                 double dosca = _elecCalculator.Get_Dosca(h, _gaugeOptions.TrackType, _gaugeOptions.TrackState);
                 // Calculo de la raiz cuadrada
-                double[] p = { a0, a1, a2, a3, a4, dosci, dosca };
+                double[] p = { tvia, dbg, dbc, dbsu, dbca, dosci, dosca };
                 double[] J = _daCalculator.Get_J(p);
                 // Coordenadas
                 _gaugeShape.LeftCoordinates[2, i] = bw + epoeu + S + qi + J[1];
@@ -72,12 +72,12 @@ namespace GALTERIX.Gauge.Electric
             {
                 double bee = _elecCalculator.Get_bee(_gaugeOptions); //calculado parcial
                 double bed = _elecCalculator.Get_bed(_gaugeOptions); //calculado parcial
-                double cDavoIzdo = _elecCalculator.Get_cw(_gaugeOptions); //calculado parcial
+                double cw = _elecCalculator.Get_cw(_gaugeOptions); //calculado parcial
                 double bw_i = _gaugeShape.LeftCoordinates[2, i];
                 double bw_d = _gaugeShape.RightCoordinates[2, i];
                 // Coordenadas
-                _gaugeShape.LeftCoordinates[4, i] = bw_i + bee - cDavoIzdo;
-                _gaugeShape.RightCoordinates[4, i] = bw_d + bed - cDavoIzdo;
+                _gaugeShape.LeftCoordinates[4, i] = bw_i + bee - cw;
+                _gaugeShape.RightCoordinates[4, i] = bw_d + bed - cw;
             }
         }
         public void Helec()

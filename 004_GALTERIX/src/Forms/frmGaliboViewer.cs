@@ -29,7 +29,7 @@ namespace GALTERIX.Forms
             InitializeComponent();
 
             Text = FormLabels.FRMVIEWER_CAPTION;
-            lblVelocidad.Text = "Contorno de Referencia";
+            lblVelocidad.Text = FormLabels.FRMVIEWER_REF;
             lblCondition.Text = "";
             _canvas = pctCanvas.CreateGraphics();
         }
@@ -162,7 +162,7 @@ namespace GALTERIX.Forms
             GraphUtils.DrawContorno(_canvas, _contorno, 6, Color.Green);
 
             dgwContorno.Rows.Clear();
-            lblVelocidad.Text = "V = 0 (D)";
+            lblVelocidad.Text = FormLabels.FRMVIEWER_VD;
             lblCondition.Text = FormLabels.FRMVIEWER_BMHC;
 
             FillCells(6, 7);
@@ -243,7 +243,7 @@ namespace GALTERIX.Forms
 
         private void btnExport_Click(object sender, EventArgs e)
         {
-            var txtContent = CsvWriter.Write(_options, _contorno, _leftPoints!, _rightPoints!);
+            var txtContent = CsvWriter.Write(_options, _contorno, _leftPoints, _rightPoints);
             ToCSV.Save(txtContent);
         }
     }

@@ -11,39 +11,31 @@ public static class GaugeSelector
     public static ObjectId GetGauge()
     {
         var pktFile = Path.Combine(
-            Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)!,
+            Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location),
             "Contorno_9.pkt"
         );
 
         var civilDoc = CivilApplication.ActiveDocument;
 
-        var gaugeObjectId = ObjectId.Null;
-
         var (hasSubAssemblie, objectId) = SubassemblyUtils.HasSub("Galibo");
 
-        gaugeObjectId = hasSubAssemblie
+        return hasSubAssemblie
             ? objectId
             : civilDoc.SubassemblyCollection.ImportSACSubassembly("Galibo", pktFile, new Point3d(0, 0, 0));
-
-        return gaugeObjectId;
     }
 
     public static ObjectId GetElecGauge()
     {
         var pktFile = Path.Combine(
-            Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)!,
+            Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location),
             "Contorno_0.pkt"
         );
 
         var civilDoc = CivilApplication.ActiveDocument;
-        var elecGaugeObjectId = ObjectId.Null;
-
         var (hasSubAssemblie, objectId) = SubassemblyUtils.HasSub("Electrico");
 
-        elecGaugeObjectId = hasSubAssemblie
+        return hasSubAssemblie
             ? objectId
             : civilDoc.SubassemblyCollection.ImportSACSubassembly("Electrico", pktFile, new Point3d(0, 0, 0));
-
-        return elecGaugeObjectId;
     }
 }

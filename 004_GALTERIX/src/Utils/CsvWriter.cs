@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using GALTERIX.Constants;
 using GALTERIX.Gauge.Common;
 using GALTERIX.Gauge.Enumerations;
 using GALTERIX.Gauge.Models;
@@ -128,8 +129,8 @@ namespace GALTERIX.Utils
 
             //LimGauge_V_B_Max_A
             strbuilder.AppendLine("\n");
-            strbuilder.AppendLine("V = Vmax (I)");
-            strbuilder.AppendLine("B(obs) maximo con H(obs) compatible");
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_VI);
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_BMHC);
             strbuilder.AppendLine("--------" + "\n");
 
             for (int i = 0; i < gaugeShape.NumPoints; i++)
@@ -146,8 +147,8 @@ namespace GALTERIX.Utils
 
             //LimGauge_V_H_Max_D
             strbuilder.AppendLine("\n");
-            strbuilder.AppendLine("V = Vmax (I)");
-            strbuilder.AppendLine("H(obs) maximo con B(obs) compatible");
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_VI);
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_HMBC);
             strbuilder.AppendLine("--------" + "\n");
 
             for (int i = 0; i < gaugeShape.NumPoints; i++)
@@ -164,8 +165,8 @@ namespace GALTERIX.Utils
 
             //LimGauge_V_B_Max_D
             strbuilder.AppendLine("\n");
-            strbuilder.AppendLine("V = 0 (D)");
-            strbuilder.AppendLine("B(obs) maximo con H(obs) compatible");
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_VD);
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_BMHC);
             strbuilder.AppendLine("--------" + "\n");
 
             for (int i = 0; i < gaugeShape.NumPoints; i++)
@@ -182,8 +183,8 @@ namespace GALTERIX.Utils
 
             //LimGauge_V_H_Max_D
             strbuilder.AppendLine("\n");
-            strbuilder.AppendLine("V = 0 (D)");
-            strbuilder.AppendLine("H(obs) maximo con B(obs) compatible");
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_VD);
+            strbuilder.AppendLine(FormLabels.FRMVIEWER_HMBC);
             strbuilder.AppendLine("--------" + "\n");
 
             for (int i = 0; i < gaugeShape.NumPoints; i++)

@@ -31,27 +31,27 @@ public static class GraphUtils
         var contorno_NumPoints = contorno.NumPoints;
 
         var xiLeft = (float)contorno.LeftCoordinates[index, 0];
-        var xiLeftPlus1 = (float)contorno.LeftCoordinates[index + 1, 0];
+        var yiLeft = (float)contorno.LeftCoordinates[index + 1, 0];
 
         var xiRight = (float)contorno.RightCoordinates[index, 0];
-        var xiRightPlus1 = (float)contorno.RightCoordinates[index + 1, 0];
+        var yiRight = (float)contorno.RightCoordinates[index + 1, 0];
 
-        DrawLine(canvas, -xiLeft, xiLeftPlus1, xiRight, xiRightPlus1, color);
+        DrawLine(canvas, -xiLeft, yiLeft, xiRight, yiRight, color);
 
         for (var i = 1; i < contorno_NumPoints; i++)
         {
             var xLeft = (float)contorno.LeftCoordinates[index, i];
-            var xLeftPlus1 = (float)contorno.LeftCoordinates[index + 1, i];
+            var yLeft = (float)contorno.LeftCoordinates[index + 1, i];
             var xRight = (float)contorno.RightCoordinates[index, i];
-            var xRightPlus1 = (float)contorno.RightCoordinates[index + 1, i];
+            var yRight = (float)contorno.RightCoordinates[index + 1, i];
 
-            DrawLine(canvas, -xiLeft, xiLeftPlus1, -xLeft, xLeftPlus1, color);
-            DrawLine(canvas, xiRight, xiRightPlus1, xRight, xRightPlus1, color);
+            DrawLine(canvas, -xiLeft, yiLeft, -xLeft, yLeft, color);
+            DrawLine(canvas, xiRight, yiRight, xRight, yRight, color);
 
             xiLeft = xLeft;
-            xiLeftPlus1 = xLeftPlus1;
+            yiLeft = yLeft;
             xiRight = xRight;
-            xiRightPlus1 = xRightPlus1;
+            yiRight = yRight;
         }
     }
 
@@ -60,27 +60,27 @@ public static class GraphUtils
         var contorno_NumPoints = contorno.NumPoints;
 
         var xiLeft = (float)contorno.LeftCoordinates[index, 0];
-        var xiLeftPlus1 = (float)contorno.LeftCoordinates[index + 1, 0];
+        var yiLeft = (float)contorno.LeftCoordinates[index + 1, 0];
 
         var xiRight = (float)contorno.RightCoordinates[index, 0];
-        var xiRightPlus1 = (float)contorno.RightCoordinates[index + 1, 0];
+        var yiRight = (float)contorno.RightCoordinates[index + 1, 0];
 
-        DrawLine(canvas, -xiLeft, xiLeftPlus1, xiRight, xiRightPlus1, color);
+        DrawLine(canvas, -xiLeft, yiLeft, xiRight, yiRight, color);
 
         for (var i = 1; i < contorno_NumPoints; i++)
         {
             var xLeft = (float)contorno.LeftCoordinates[index, i];
-            var xLeftPlus1 = (float)contorno.LeftCoordinates[index + 1, i];
+            var yLeft = (float)contorno.LeftCoordinates[index + 1, i];
             var xRight = (float)contorno.RightCoordinates[index, i];
-            var xRightPlus1 = (float)contorno.RightCoordinates[index + 1, i];
+            var yRight = (float)contorno.RightCoordinates[index + 1, i];
 
-            DrawLine(canvas, -xiLeft, xiLeftPlus1, -xLeft, xLeftPlus1, color);
-            DrawLine(canvas, xiRight, xiRightPlus1, xRight, xRightPlus1, color);
+            DrawLine(canvas, -xiLeft, yiLeft, -xLeft, yLeft, color);
+            DrawLine(canvas, xiRight, yiRight, xRight, yRight, color);
 
             xiLeft = xLeft;
-            xiLeftPlus1 = xLeftPlus1;
+            yiLeft = yLeft;
             xiRight = xRight;
-            xiRightPlus1 = xRightPlus1;
+            yiRight = yRight;
         }
     }
 

@@ -51,7 +51,7 @@ Public Class frmAlineaciones
         btnInforme.Enabled = tvAlineaciones.Nodes.Count > 0
     End Sub
 
-    Private Sub tvSolidos_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvAlineaciones.AfterSelect
+    Private Sub tvAlineaciones_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvAlineaciones.AfterSelect
         ' Only a mouse selection loads the alignment. Any other selection turns the search off,
         ' leaving the last data shown.
         If e.Node Is Nothing OrElse e.Action <> TreeViewAction.ByMouse Then

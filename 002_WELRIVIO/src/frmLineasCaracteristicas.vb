@@ -15,7 +15,7 @@ Public Class frmLineasCaracteristicas
   ''' </summary>
   Private LFl As New List(Of C3DFeatureLine)
 
-  Private Sub frmAlineaciones_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+  Private Sub frmLineasCaracteristicas_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
     If frmLc IsNot Nothing Then
       frmLc = Nothing
     End If
@@ -23,7 +23,7 @@ Public Class frmLineasCaracteristicas
     GC.WaitForPendingFinalizers()
   End Sub
 
-  Private Sub frmAlineaciones_Load(sender As Object, e As EventArgs) Handles Me.Load
+  Private Sub frmLineasCaracteristicas_Load(sender As Object, e As EventArgs) Handles Me.Load
     Control.CheckForIllegalCrossThreadCalls = False
     Me.Text = "Lineas características " & CONFIGURACION.Conf._appnameversion
     LineasCaracteristicasRellena()

@@ -7,7 +7,7 @@ Public Class frmPeraltes
     Dim oAlig As C3DPeralte = Nothing
 
 
-    Private Sub frmAlineaciones_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmPeraltes_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         If frmPe IsNot Nothing Then
             frmPe = Nothing
         End If
@@ -18,7 +18,7 @@ Public Class frmPeraltes
 
     End Sub
 
-    Private Sub frmAlineaciones_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmPeraltes_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Control.CheckForIllegalCrossThreadCalls = False
         Me.Text = "Datos de Peraltes (Curvas) " & CONFIGURACION.Conf._appnameversion
         PeraltesRellena()

@@ -14,7 +14,7 @@ Imports ClosedXML.Excel
 
 Public Class frmPipes
 
-    Private Sub frmAlineaciones_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub frmPipes_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         ' This drops the form's references to the network data and forces a full collection before
         ' the close returns.
         frmPi = Nothing
@@ -24,7 +24,7 @@ Public Class frmPipes
         GC.Collect()
         GC.WaitForPendingFinalizers()
     End Sub
-    Private Sub frmAlineaciones_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmPipes_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         CheckForIllegalCrossThreadCalls = False
         Me.Text = "Datos de Tubos " & CONFIGURACION.Conf._appnameversion
         ' The tree is filled once per form load, and later clicks never refresh it.

@@ -84,14 +84,14 @@ Public Class frmSolidos
         Dim Handle As String = If(d.ContainsKey("Handle"), d.Item("Handle"), "")
         Dim ObjectId As String = If(d.ContainsKey("ObjectId"), d.Item("ObjectId"), "")
 
-        Dim ľEnts As New List(Of Autodesk.AutoCAD.Interop.Common.AcadEntity)
+        Dim lEnts As New List(Of Autodesk.AutoCAD.Interop.Common.AcadEntity)
         Try
             If e.Action = TreeViewAction.ByMouse AndAlso Not Handle = "" Then
-                ľEnts.Add(Eventos.COMDoc.HandleToObject(Handle))
-                WELVIDEX.A2acad.Seleccion_CreaResaltaTiempo(ľEnts, 2000, True)
+                lEnts.Add(Eventos.COMDoc.HandleToObject(Handle))
+                WELVIDEX.A2acad.Seleccion_CreaResaltaTiempo(lEnts, 2000, True)
             ElseIf e.Action = TreeViewAction.ByMouse AndAlso Not ObjectId = "" Then
-                ľEnts.Add(Eventos.COMDoc.ObjectIdToObject(CLng(ObjectId)))
-                WELVIDEX.A2acad.Seleccion_CreaResaltaTiempo(ľEnts, 2000, True)
+                lEnts.Add(Eventos.COMDoc.ObjectIdToObject(CLng(ObjectId)))
+                WELVIDEX.A2acad.Seleccion_CreaResaltaTiempo(lEnts, 2000, True)
             End If
         Catch ex As Exception
             ' A handle or id that no longer resolves is only logged; the property list below is
@@ -117,24 +117,24 @@ Public Class frmSolidos
         pbDatos.Maximum = tvSolidos.Nodes.Count * 2
 
         ' The workbook sits beside the drawing with the same name, so Tramo.dwg gives Tramo.xlsx.
-        Dim ľLibro As String = IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.ActiveDocument.FullName, ".xlsx")
+        Dim libro As String = IO.Path.ChangeExtension(Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.ActiveDocument.FullName, ".xlsx")
 
         ' If deletion fails, the template is not copied and the old workbook is overwritten cell by
         ' cell.
-        If IO.File.Exists(ľLibro) AndAlso Not WELVIDEX.Extensions.IsOpen(ľLibro) Then
+        If IO.File.Exists(libro) AndAlso Not WELVIDEX.Extensions.IsOpen(libro) Then
             Try
-                IO.File.Delete(ľLibro)
+                IO.File.Delete(libro)
             Catch ex As Exception
             End Try
         End If
         ' A drawing never saved has no name to put the workbook beside, and a copy can fail: with no
         ' workbook, or with one still open, the export is reported and stops.
         Try
-            If IO.File.Exists(CONFIGURACION.Conf._appEXCELBD_Solidos) AndAlso Not IO.File.Exists(ľLibro) Then IO.File.Copy(CONFIGURACION.Conf._appEXCELBD_Solidos, ľLibro, True)
+            If IO.File.Exists(CONFIGURACION.Conf._appEXCELBD_Solidos) AndAlso Not IO.File.Exists(libro) Then IO.File.Copy(CONFIGURACION.Conf._appEXCELBD_Solidos, libro, True)
         Catch ex As Exception
         End Try
-        If Not IO.File.Exists(ľLibro) OrElse WELVIDEX.Extensions.IsOpen(ľLibro) Then
-            MsgBox("Error con fichero " & ľLibro)
+        If Not IO.File.Exists(libro) OrElse WELVIDEX.Extensions.IsOpen(libro) Then
+            MsgBox("Error con fichero " & libro)
             tvSolidos.Enabled = True
             btnInforme.Enabled = True
             Exit Sub
@@ -186,7 +186,7 @@ Public Class frmSolidos
             Lista.Add("T" & n, If(d.ContainsKey("NombreRegión"), d.Item("NombreRegión"), ""))
 
             ' Each row is a separate write to the workbook file.
-            If IO.File.Exists(ľLibro) Then WELVIDEX.Utiles.Excel_EscribeCellsColeccion(ľLibro, Lista.Keys.ToArray, Lista.Values.ToArray, Nothing, True)
+            If IO.File.Exists(libro) Then WELVIDEX.Utiles.Excel_EscribeCellsColeccion(libro, Lista.Keys.ToArray, Lista.Values.ToArray, Nothing, True)
 
             numero += 1
             Application.DoEvents()
@@ -195,8 +195,8 @@ Public Class frmSolidos
         ' Borders cover the template rows plus every written row. With no elements, numero stays 3
         ' and the range is A1:T2.
         Dim rango As String = "A1:T" & (numero - 1).ToString
-        WELVIDEX.Utiles.Excel_BorderEnRango(ľLibro, rango, Nothing, True, True, True, True, True, True, ClosedXML.Excel.XLBorderStyleValues.Thin, Nothing)
-        If IO.File.Exists(ľLibro) Then Dim ep = Process.Start(ľLibro)
+        WELVIDEX.Utiles.Excel_BorderEnRango(libro, rango, Nothing, True, True, True, True, True, True, ClosedXML.Excel.XLBorderStyleValues.Thin, Nothing)
+        If IO.File.Exists(libro) Then Dim ep = Process.Start(libro)
         Me.Close()
     End Sub
 

@@ -18,13 +18,12 @@ Namespace SOLID3DPNG
                                         Assembly.GetExecutingAssembly,
                                         False, False, 20)
 
-                Dim pap As String = Path.Combine(CONFIGURACION.Conf._appfolder, "VerificaNormativa.dll")
+                Dim rutaVerificaNormativa As String = Path.Combine(CONFIGURACION.Conf._appfolder, "VerificaNormativa.dll")
                 ' The validation library is optional. A missing file is skipped, and a failed load
                 ' is only printed to debug output.
-                If File.Exists(pap) Then
-                    Dim AC As System.Reflection.Assembly
+                If File.Exists(rutaVerificaNormativa) Then
                     Try
-                        AC = System.Reflection.Assembly.LoadFrom(pap)
+                        System.Reflection.Assembly.LoadFrom(rutaVerificaNormativa)
                     Catch ex As Exception
                         Debug.Print(ex.ToString)
                     End Try
@@ -57,8 +56,8 @@ Namespace SOLID3DPNG
             CONFIGURACION.Conf._Log = Log
             If Log Then CONFIGURACION.Conf.PonLogConf("Añadidos enventos", True)
             ' Block libraries load on a background task so AutoCAD startup does not wait for them.
-            Dim t3 As New Task(Sub() BIBLIOTECA_CARGA())
-            t3.Start()
+            Dim tarea As New Task(Sub() BIBLIOTECA_CARGA())
+            tarea.Start()
 
 
 

@@ -51,9 +51,9 @@ Public Class C3DPressureAppurtenance
 
 
         'NomDiaDes
-        Dim d = From x In oPa.PartData.GetAllPropertyIds Where oPa.PartData.GetProperty(x).Name = "DIAMETER_NOMINAL" Select oPa.PartData.GetProperty(x).Value
+        Dim IDiamNom = From x In oPa.PartData.GetAllPropertyIds Where oPa.PartData.GetProperty(x).Name = "DIAMETER_NOMINAL" Select oPa.PartData.GetProperty(x).Value
         ' Empty string if the part has no DIAMETER_NOMINAL property.
-        NomDiaDes = If(d.Count = 0, "", d.First.ToString)
+        NomDiaDes = If(IDiamNom.Count = 0, "", IDiamNom.First.ToString)
 
 
         'Alineamiento
@@ -68,14 +68,14 @@ Public Class C3DPressureAppurtenance
         ' Both values stay empty when no reference alignment is set. Only the X and Y of
         ' StartPoint are projected onto it.
         If oPa.ReferenceAlignmentId <> ObjectId.Null Then
-            Dim d1, d2 As Double
-            CType(oPa.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).StationOffset(oPa.StartPoint.X, oPa.StartPoint.Y, d1, d2)
-            Dim s1 As String = CType(oPa.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).GetStationStringWithEquations(d1)
+            Dim staValue, offValue As Double
+            CType(oPa.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).StationOffset(oPa.StartPoint.X, oPa.StartPoint.Y, staValue, offValue)
+            Dim staText As String = CType(oPa.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).GetStationStringWithEquations(staValue)
             ' Station equations are kept in the station text.
-            Station = s1 + "m"
+            Station = staText + "m"
             ' Offset keeps three decimals, e.g. 2.5 becomes "2.500m". The decimal separator
             ' depends on the current culture, here and in the coordinates.
-            Offset = d2.ToString("F3") + "m"
+            Offset = offValue.ToString("F3") + "m"
 
         End If
 

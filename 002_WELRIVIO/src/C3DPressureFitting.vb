@@ -46,9 +46,9 @@ Public Class C3DPressureFitting
 
 
         'NomDiaDes
-        Dim d = From x In oPf.PartData.GetAllPropertyIds Where oPf.PartData.GetProperty(x).Name = "DIAMETER_NOMINAL" Select oPf.PartData.GetProperty(x).Value
+        Dim IDiamNom = From x In oPf.PartData.GetAllPropertyIds Where oPf.PartData.GetProperty(x).Name = "DIAMETER_NOMINAL" Select oPf.PartData.GetProperty(x).Value
         ' Empty when the part data has no DIAMETER_NOMINAL property.
-        NomDiaDes = If(d.Count = 0, "", d.First.ToString)
+        NomDiaDes = If(IDiamNom.Count = 0, "", IDiamNom.First.ToString)
 
 
         'Alineamiento
@@ -63,14 +63,14 @@ Public Class C3DPressureFitting
         ' Without a reference alignment, station and offset stay empty. Both are measured from
         ' StartPoint X and Y only.
         If oPf.ReferenceAlignmentId <> ObjectId.Null Then
-            Dim d1, d2 As Double
-            CType(oPf.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).StationOffset(oPf.StartPoint.X, oPf.StartPoint.Y, d1, d2)
-            Dim s1 As String = CType(oPf.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).GetStationStringWithEquations(d1)
+            Dim staValue, offValue As Double
+            CType(oPf.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).StationOffset(oPf.StartPoint.X, oPf.StartPoint.Y, staValue, offValue)
+            Dim staText As String = CType(oPf.ReferenceAlignmentId.GetObject(OpenMode.ForRead), Alignment).GetStationStringWithEquations(staValue)
             ' The station text keeps the alignment's station equations.
-            Station = s1 + "m"
+            Station = staText + "m"
             ' Three decimals, e.g. 2.5 gives "2.500m". The decimal separator follows the current
             ' culture, as it does for the coordinates below.
-            Offset = d2.ToString("F3") + "m"
+            Offset = offValue.ToString("F3") + "m"
 
         End If
 

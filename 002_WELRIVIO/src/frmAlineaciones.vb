@@ -177,10 +177,10 @@ Public Class frmAlineaciones
                 Utiles.Excel_EscribeCell(sFich, "B3", DateTime.Now.ToString, i, False, ClosedXML.Excel.XLAlignmentHorizontalValues.General)
             End If
 
-            Dim x As String = "A"
-            Dim xx As String = "P"
-            Dim y As Integer = 5
-            Dim yy As Integer = 5
+            Dim letraColInicio As String = "A"
+            Dim letraColFinal As String = "P"
+            Dim filaInicio As Integer = 5
+            Dim filaFin As Integer = 5
 
             Dim olstLines As List(Of String()) = Align_DameDatos(oAlig)
 
@@ -189,35 +189,35 @@ Public Class frmAlineaciones
                 Dim col() As String = olstLines.Item(j)
                 'escribir registro
                 Dim dic As New Dictionary(Of String, String)
-                ' Line j goes to row y + j: the header (j = 0) lands on row 5 and the first
+                ' Line j goes to row filaInicio + j: the header (j = 0) lands on row 5 and the first
                 ' segment on row 6. Columns A to P match the 16 entries of each line.
-                dic.Add("A" & (y + j), col(0))
-                dic.Add("B" & (y + j), col(1))
-                dic.Add("C" & (y + j), col(2))
-                dic.Add("D" & (y + j), col(3))
-                dic.Add("E" & (y + j), col(4))
-                dic.Add("F" & (y + j), col(5))
-                dic.Add("G" & (y + j), col(6))
-                dic.Add("H" & (y + j), col(7))
-                dic.Add("I" & (y + j), col(8))
-                dic.Add("J" & (y + j), col(9))
-                dic.Add("K" & (y + j), col(10))
-                dic.Add("L" & (y + j), col(11))
-                dic.Add("M" & (y + j), col(12))
-                dic.Add("N" & (y + j), col(13))
-                dic.Add("O" & (y + j), col(14))
-                dic.Add("P" & (y + j), col(15))
+                dic.Add("A" & (filaInicio + j), col(0))
+                dic.Add("B" & (filaInicio + j), col(1))
+                dic.Add("C" & (filaInicio + j), col(2))
+                dic.Add("D" & (filaInicio + j), col(3))
+                dic.Add("E" & (filaInicio + j), col(4))
+                dic.Add("F" & (filaInicio + j), col(5))
+                dic.Add("G" & (filaInicio + j), col(6))
+                dic.Add("H" & (filaInicio + j), col(7))
+                dic.Add("I" & (filaInicio + j), col(8))
+                dic.Add("J" & (filaInicio + j), col(9))
+                dic.Add("K" & (filaInicio + j), col(10))
+                dic.Add("L" & (filaInicio + j), col(11))
+                dic.Add("M" & (filaInicio + j), col(12))
+                dic.Add("N" & (filaInicio + j), col(13))
+                dic.Add("O" & (filaInicio + j), col(14))
+                dic.Add("P" & (filaInicio + j), col(15))
 
                 Utiles.Excel_EscribeCellsColeccion(sFich, dic.Keys.ToArray, dic.Values.ToArray, i, True)
 
-                ' yy ends as the last written row, at least 5 because every list starts with its
+                ' filaFin ends as the last written row, at least 5 because every list starts with its
                 ' header line.
-                yy = y + j
+                filaFin = filaInicio + j
 
                 Application.DoEvents()
             Next
 
-            Dim rango As String = "A5:P" & yy.ToString
+            Dim rango As String = "A5:P" & filaFin.ToString
             Utiles.Excel_BorderEnRango(sFich, rango, i, True, True, True, True, True, True, ClosedXML.Excel.XLBorderStyleValues.Thin, Nothing)
 
             i += 1

@@ -104,9 +104,9 @@ Public Class frmBiblioteca
         ' The ImageKey check keeps a folder whose name ends in "dwg" from being looked up.
         If Not e.Node.ImageKey.StartsWith("Dwg") Then Exit Sub
         ' FullPath must equal the Tag exactly, including case.
-        Dim bm As FicheroDWG = orden.FirstOrDefault(Function(x) x.FullPath = node_dwg)
-        If bm Is Nothing Then Exit Sub
-        pbDwg.Image = bm.Bitmap
+        Dim fichero As FicheroDWG = orden.FirstOrDefault(Function(x) x.FullPath = node_dwg)
+        If fichero Is Nothing Then Exit Sub
+        pbDwg.Image = fichero.Bitmap
     End Sub
 
     Private Sub tvDwg_NodeMouseDoubleClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles tvDwg.NodeMouseDoubleClick

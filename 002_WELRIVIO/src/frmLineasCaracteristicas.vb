@@ -44,9 +44,9 @@ Public Class frmLineasCaracteristicas
       'FeatureLine
       For Each oLc As C3DFeatureLine In oC3dSite.C3DFeatureLine_DameOrden
         Dim oNode As New TreeNode
-        Dim n As String = oLc.Name
-        oNode.Name = n
-        oNode.Text = n
+        Dim nombre As String = oLc.Name
+        oNode.Name = nombre
+        oNode.Text = nombre
         ' The ObjectId in Tag is the only link used to find the line again in LFl.
         oNode.Tag = oLc.FeatureLineId
         ' Nodes are keyed by name. A feature line whose name is already in the tree is not added,
@@ -158,31 +158,31 @@ Public Class frmLineasCaracteristicas
     Dim encastellano As Boolean = Me.rbSpanis.Checked
     ' ChangeExtension swaps only the last extension, so "Tramo.dwg" becomes
     ' "Tramo.LineasCaracteristicas.xlsx" beside the drawing.
-    Dim fl As String = IO.Path.ChangeExtension(Application.AcadApplication.ActiveDocument.FullName, _
+    Dim ficheroExcel As String = IO.Path.ChangeExtension(Application.AcadApplication.ActiveDocument.FullName, _
                                                                           "LineasCaracteristicas.xlsx")
     Try
-      If IO.File.Exists(fl) Then
-        If Not WELVIDEX.Extensions.IsOpen(fl) Then
+      If IO.File.Exists(ficheroExcel) Then
+        If Not WELVIDEX.Extensions.IsOpen(ficheroExcel) Then
           Try
-            IO.File.Delete(fl)
+            IO.File.Delete(ficheroExcel)
           Catch ex As Exception
 
           End Try
         End If
       End If
-      ' The template is copied only when no workbook is left at fl. If the delete above failed,
+      ' The template is copied only when no workbook is left at ficheroExcel. If the delete above failed,
       ' the old file is written over in place.
       If IO.File.Exists(Conf._appEXCELBD_Alineaciones) Then
-        If Not IO.File.Exists(fl) Then
-          IO.File.Copy(Conf._appEXCELBD_Alineaciones, fl, False)
+        If Not IO.File.Exists(ficheroExcel) Then
+          IO.File.Copy(Conf._appEXCELBD_Alineaciones, ficheroExcel, False)
         End If
       End If
     Catch ex As System.Exception
     End Try
     ' An open workbook cannot be deleted and replaced, so it is reported and left as it is, and the
     ' tree and the export are enabled again.
-    If Not IO.File.Exists(fl) OrElse WELVIDEX.Extensions.IsOpen(fl) Then
-      MsgBox("Error con fichero " & fl)
+    If Not IO.File.Exists(ficheroExcel) OrElse WELVIDEX.Extensions.IsOpen(ficheroExcel) Then
+      MsgBox("Error con fichero " & ficheroExcel)
       Me.tvLineasC.Enabled = True
       btnInforme.Enabled = True
       Exit Sub
@@ -198,31 +198,31 @@ Public Class frmLineasCaracteristicas
     pbDatos.Maximum = nTotal
     pbDatos.Visible = True
     ' Sheets are 1-based, and there is one sheet per tree node in tree order.
-    Dim nH As Integer = 1
-    For Each dr As TreeNode In Me.tvLineasC.Nodes
-      Dim oLc As C3DFeatureLine = LFl.Find(Function(x) x.FeatureLineId = CType(dr.Tag, ObjectId))
+    Dim hoja As Integer = 1
+    For Each nodo As TreeNode In Me.tvLineasC.Nodes
+      Dim oLc As C3DFeatureLine = LFl.Find(Function(x) x.FeatureLineId = CType(nodo.Tag, ObjectId))
       If oLc Is Nothing Then Exit Sub
 
       'Ponemos nombre a la hoja según alineacion encontrada
-      Excel_PonNombreHoja(fl, nH, oLc.Name)
-      If IO.File.Exists(fl) Then
+      Excel_PonNombreHoja(ficheroExcel, hoja, oLc.Name)
+      If IO.File.Exists(ficheroExcel) Then
         'Cabecera
-        Excel_EscribeCell(fl, "A1", "Proyecto: ", nH, False, Excel.XLAlignmentHorizontalValues.Right)
-        Excel_EscribeCell(fl, "A2", "Linea: ", nH, False, Excel.XLAlignmentHorizontalValues.Right)
-        Excel_EscribeCell(fl, "A3", "Fecha: ", nH, False, Excel.XLAlignmentHorizontalValues.Right)
-        Excel_EscribeCell(fl, "B1", CType(Application.AcadApplication.ActiveDocument, Autodesk.AutoCAD.Interop.AcadDocument).Name, nH, False, Excel.XLAlignmentHorizontalValues.General)
-        Excel_EscribeCell(fl, "B2", oLc.Name, nH, False, Excel.XLAlignmentHorizontalValues.General)
-        Excel_EscribeCell(fl, "B3", Date.Now.ToString, nH, False, Excel.XLAlignmentHorizontalValues.General)
+        Excel_EscribeCell(ficheroExcel, "A1", "Proyecto: ", hoja, False, Excel.XLAlignmentHorizontalValues.Right)
+        Excel_EscribeCell(ficheroExcel, "A2", "Linea: ", hoja, False, Excel.XLAlignmentHorizontalValues.Right)
+        Excel_EscribeCell(ficheroExcel, "A3", "Fecha: ", hoja, False, Excel.XLAlignmentHorizontalValues.Right)
+        Excel_EscribeCell(ficheroExcel, "B1", CType(Application.AcadApplication.ActiveDocument, Autodesk.AutoCAD.Interop.AcadDocument).Name, hoja, False, Excel.XLAlignmentHorizontalValues.General)
+        Excel_EscribeCell(ficheroExcel, "B2", oLc.Name, hoja, False, Excel.XLAlignmentHorizontalValues.General)
+        Excel_EscribeCell(ficheroExcel, "B3", Date.Now.ToString, hoja, False, Excel.XLAlignmentHorizontalValues.General)
 
       End If
 
       'Datos
-      Dim c1 As String = "A"
-      Dim c2 As String = "F"
+      Dim letraColInicio As String = "A"
+      Dim letraColFinal As String = "F"
       ' The data block starts at row 5, below the header cells in A1:B3. Row i of lDatos goes to
       ' row 5 + i, so 10 points fill rows 5 to 15 and get the border A5:F15.
-      Dim nr As Integer = 5
-      Dim nr1 As Integer = 5
+      Dim filaInicio As Integer = 5
+      Dim filaFin As Integer = 5
       Dim lDatos As List(Of String()) = LineasC_DameDatos(oLc, Me.rbSpanis.Checked)
       For i As Integer = 0 To lDatos.Count - 1
         If pbDatos.Value < pbDatos.Maximum Then
@@ -233,37 +233,37 @@ Public Class frmLineasCaracteristicas
         If pbDatos.Value < pbDatos.Maximum Then
           pbDatos.Value += 1
         End If
-        Dim Ds As String() = lDatos(i)
+        Dim linea As String() = lDatos(i)
         ' The first point has no grade back, and the last point has no length or grade ahead. A
         ' line with a single point only loses its grade back, because the first check wins.
         If i = 1 Then
-          Ds(4) = ""
+          linea(4) = ""
         Else
           If i = lDatos.Count - 1 Then
-            Ds(3) = ""
-            Ds(5) = ""
+            linea(3) = ""
+            linea(5) = ""
           End If
         End If
-        Dim dt As New Dictionary(Of String, String)
-        dt.Add("A" & nr + i, Ds(0))
-        dt.Add("B" & nr + i, Ds(1))
-        dt.Add("C" & nr + i, Ds(2))
-        dt.Add("D" & nr + i, Ds(3))
-        dt.Add("E" & nr + i, Ds(4))
-        dt.Add("F" & nr + i, Ds(5))
-        Excel_EscribeCellsColeccion(fl, dt.Keys.ToArray, dt.Values.ToArray, nH, True)
+        Dim celdas As New Dictionary(Of String, String)
+        celdas.Add("A" & filaInicio + i, linea(0))
+        celdas.Add("B" & filaInicio + i, linea(1))
+        celdas.Add("C" & filaInicio + i, linea(2))
+        celdas.Add("D" & filaInicio + i, linea(3))
+        celdas.Add("E" & filaInicio + i, linea(4))
+        celdas.Add("F" & filaInicio + i, linea(5))
+        Excel_EscribeCellsColeccion(ficheroExcel, celdas.Keys.ToArray, celdas.Values.ToArray, hoja, True)
 
-        nr1 = nr + i
+        filaFin = filaInicio + i
         System.Windows.Forms.Application.DoEvents()
       Next
-      Dim rangoD As String = "A5:F" & nr1.ToString
-      Utiles.Excel_BorderEnRango(fl, rangoD, nH, True, True, True, True, True, True, Excel.XLBorderStyleValues.Thin, Nothing)
-      nH += 1
+      Dim rangoD As String = "A5:F" & filaFin.ToString
+      Utiles.Excel_BorderEnRango(ficheroExcel, rangoD, hoja, True, True, True, True, True, True, Excel.XLBorderStyleValues.Thin, Nothing)
+      hoja += 1
       System.Windows.Forms.Application.DoEvents()
     Next
 
-    If IO.File.Exists(fl) Then
-      Dim p As Process = Process.Start(fl)
+    If IO.File.Exists(ficheroExcel) Then
+      Dim p As Process = Process.Start(ficheroExcel)
     End If
     Me.Close()
   End Sub

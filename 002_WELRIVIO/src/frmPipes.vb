@@ -46,9 +46,9 @@ Public Class frmPipes
 
         For Each oPn As C3DPipeNetwork In oPipes.LPn
             Dim nodo As New TreeNode
-            Dim stx = oPn.name
-            nodo.Name = stx
-            nodo.Text = stx
+            Dim nombre = oPn.name
+            nodo.Name = nombre
+            nodo.Text = nombre
             nodo.Tag = oPn
             tvPipes.Nodes.Add(nodo)
             nodo = Nothing
@@ -56,9 +56,9 @@ Public Class frmPipes
         Next
         For Each oPnp As C3DPipeNetworkPressure In oPipes.LPPn
             Dim nodo As New TreeNode
-            Dim stx = oPnp.Name
-            nodo.Name = stx
-            nodo.Text = stx
+            Dim nombre = oPnp.Name
+            nodo.Name = nombre
+            nodo.Text = nombre
             nodo.Tag = oPnp
             tvPipes.Nodes.Add(nodo)
             nodo = Nothing
@@ -107,16 +107,16 @@ Public Class frmPipes
         lblDatos.Text = ""
         ' A Tag of neither network type leaves both fields empty, which disables the search button
         ' below.
-        Dim oo = e.Node.Tag
-        If TypeOf oo Is C3DPipeNetwork Then
-            oPn1 = oo
+        Dim etiqueta = e.Node.Tag
+        If TypeOf etiqueta Is C3DPipeNetwork Then
+            oPn1 = etiqueta
             lblDatos.Text &= "Nombre: " & vbTab & e.Node.Text & vbNewLine
             lblDatos.Text &= "Tubos: " & vbTab & oPn1.LPi.Count.ToString & vbNewLine
             lblDatos.Text &= "Estructuras: " & vbTab & oPn1.LSt.Count.ToString
             tabDatos.TabPages.Add(tabTuberias)
             tabDatos.TabPages.Add(tabEstructuras)
-        ElseIf TypeOf oo Is C3DPipeNetworkPressure Then
-            oPnp1 = oo
+        ElseIf TypeOf etiqueta Is C3DPipeNetworkPressure Then
+            oPnp1 = etiqueta
             lblDatos.Text &= "Nombre: " & vbTab & e.Node.Text & vbNewLine
             lblDatos.Text &= "Tubos presión: " & vbTab & oPnp1.LPp.Count.ToString & vbNewLine
             lblDatos.Text &= "Accesorios: " & vbTab & oPnp1.LPf.Count.ToString & vbNewLine
@@ -140,17 +140,17 @@ Public Class frmPipes
 
             ' The branch depends on the selected node's Tag. It agrees with oPn1 and oPnp1 because
             ' AfterSelect set them from the same Tag.
-            Dim oo = tvPipes.SelectedNode.Tag
-            If TypeOf oo Is C3DPipeNetwork Then
+            Dim etiqueta = tvPipes.SelectedNode.Tag
+            If TypeOf etiqueta Is C3DPipeNetwork Then
                 'preparo grids
                 For Each stc In oPn1.cabecerasPi
                     ' Each header doubles as the column name and its caption.
                     dgvPipe.Columns.Add(stc, stc)
                 Next
-                For Each ofit As C3DPipe In oPn1.LPi
+                For Each oPi As C3DPipe In oPn1.LPi
                     ' DameArrayDatos fills the cells left to right, so its field order must match
                     ' cabecerasPi. The same pairing holds for every grid and every sheet.
-                    Dim xls = ofit.DameArrayDatos
+                    Dim xls = oPi.DameArrayDatos
                     dgvPipe.Rows.Add(xls)
                 Next
                 For Each stc In oPn1.cabecerasSt
@@ -160,7 +160,7 @@ Public Class frmPipes
                     Dim xls = oStr.DameArrayDatos
                     dgvStructure.Rows.Add(xls)
                 Next
-            ElseIf TypeOf oo Is C3DPipeNetworkPressure Then
+            ElseIf TypeOf etiqueta Is C3DPipeNetworkPressure Then
                 'preparo grids
                 For Each stc In oPnp1.cabecerasPp
                     dgvPressurePipe.Columns.Add(stc, stc)
@@ -292,14 +292,14 @@ Public Class frmPipes
             stC.clear
             stF.clear
 
-            For Each oo As C3DPipe In oPn.LPi
+            For Each oPi As C3DPipe In oPn.LPi
                 ' ProgressBar rejects a Value above Maximum, so the step is skipped once the bar
                 ' is full.
                 If pbDatos.Value < pbDatos.Maximum Then pbDatos.Value += 1
-                Dim d() As String = oo.DameArrayDatos
-                For ii As Integer = 0 To d.Count - 1
+                Dim datos() As String = oPi.DameArrayDatos
+                For ii As Integer = 0 To datos.Count - 1
                     stC.Add(columnasT(ii) & fila.ToString)
-                    stF.Add(d(ii))
+                    stF.Add(datos(ii))
                     System.Windows.Forms.Application.DoEvents()
                 Next
                 fila += 1
@@ -340,12 +340,12 @@ Public Class frmPipes
             fila = ini_fila + 1
             stC.Clear()
             stF.Clear()
-            For Each oo As C3DStructure In oPn.LSt
+            For Each oStr As C3DStructure In oPn.LSt
                 If pbDatos.Value < pbDatos.Maximum Then pbDatos.Value += 1
-                Dim d() As String = oo.DameArrayDatos
-                For ii As Integer = 0 To d.Count - 1
+                Dim datos() As String = oStr.DameArrayDatos
+                For ii As Integer = 0 To datos.Count - 1
                     stC.Add(columnasT(ii) & fila.ToString)
-                    stF.Add(d(ii))
+                    stF.Add(datos(ii))
                     System.Windows.Forms.Application.DoEvents()
                 Next
                 fila += 1
@@ -387,12 +387,12 @@ Public Class frmPipes
             stC.clear
             stF.clear
 
-            For Each oo As C3DPressurePipe In oPnp.LPp
+            For Each oPp As C3DPressurePipe In oPnp.LPp
                 If pbDatos.Value < pbDatos.Maximum Then pbDatos.Value += 1
-                Dim d() As String = oo.DameArrayDatos
-                For ii As Integer = 0 To d.Count - 1
+                Dim datos() As String = oPp.DameArrayDatos
+                For ii As Integer = 0 To datos.Count - 1
                     stC.Add(columnasT(ii) & fila.ToString)
-                    stF.Add(d(ii))
+                    stF.Add(datos(ii))
                     System.Windows.Forms.Application.DoEvents()
                 Next
                 fila += 1
@@ -429,12 +429,12 @@ Public Class frmPipes
             fila = ini_fila + 1
             stC.Clear()
             stF.Clear()
-            For Each oo As C3DPressureFitting In oPnp.LPf
+            For Each oPf As C3DPressureFitting In oPnp.LPf
                 If pbDatos.Value < pbDatos.Maximum Then pbDatos.Value += 1
-                Dim d() As String = oo.DameArrayDatos
-                For ii As Integer = 0 To d.Count - 1
+                Dim datos() As String = oPf.DameArrayDatos
+                For ii As Integer = 0 To datos.Count - 1
                     stC.Add(columnasT(ii) & fila.ToString)
-                    stF.Add(d(ii))
+                    stF.Add(datos(ii))
                     System.Windows.Forms.Application.DoEvents()
                 Next
                 fila += 1
@@ -471,12 +471,12 @@ Public Class frmPipes
             fila = ini_fila + 1
             stC.Clear()
             stF.Clear()
-            For Each oo As C3DPressureAppurtenance In oPnp.LPa
+            For Each oApp As C3DPressureAppurtenance In oPnp.LPa
                 If pbDatos.Value < pbDatos.Maximum Then pbDatos.Value += 1
-                Dim d() As String = oo.DameArrayDatos
-                For ii As Integer = 0 To d.Count - 1
+                Dim datos() As String = oApp.DameArrayDatos
+                For ii As Integer = 0 To datos.Count - 1
                     stC.Add(columnasT(ii) & fila.ToString)
-                    stF.Add(d(ii))
+                    stF.Add(datos(ii))
                     System.Windows.Forms.Application.DoEvents()
                 Next
                 fila += 1

@@ -24,11 +24,11 @@ Public Class C3DAlig
     ''' sub-entities give 5.
     ''' </summary>
     Public Function SubEntity_DameTotal() As Integer
-        Dim int As Integer = 0
+        Dim total As Integer = 0
         For Each oEnt In LEnt
-            int += oEnt.LSub.Count
+            total += oEnt.LSub.Count
         Next
-        Return int
+        Return total
     End Function
     ''' <summary>
     ''' Column header labels for the report.
@@ -56,7 +56,7 @@ Public Class C3DAligEntity
     Public Property EntityId As String
     Public Property Constraint1 As String
     Public Property EntityType As String
-    Public Property SusEntityCount As Integer
+    Public Property SubEntityCount As Integer
     Public Property StartStation As Double
     Public Property oAlignmentEntity As Autodesk.Civil.DatabaseServices.AlignmentEntity
     Public Property LSub As List(Of C3DAligSubEntity)
@@ -68,7 +68,7 @@ Public Class C3DAligEntity
         oAlignmentEntity = oEnt
         EntityId = oEnt.EntityId.ToString
         EntityType = oEnt.EntityType.ToString
-        SusEntityCount = oEnt.SubEntityCount
+        SubEntityCount = oEnt.SubEntityCount
         LSub = New List(Of C3DAligSubEntity)
         For i As Integer = 0 To oEnt.SubEntityCount - 1
             LSub.Add(New C3DAligSubEntity(oEnt.Item(i)))

@@ -86,7 +86,7 @@ Public Class C3DPoint3D
     Public Property key As String = Guid.NewGuid.ToString("N")
     Public Property FeatureLineId As ObjectId = ObjectId.Null
     Public Property CorridorId As ObjectId = ObjectId.Null
-    Public Property IsBread As Boolean = False
+    Public Property IsBreak As Boolean = False
     Public Property Offset As Double = Double.NaN
     Public Property Station As Double = Double.NaN
     Public Property Parameter As Double = Double.NaN
@@ -166,7 +166,7 @@ End Class
 Public Class C3DFeatureLinePoint
     Public Property FeatureLineId As ObjectId = ObjectId.Null
     Public Property CorridorId As ObjectId = ObjectId.Null
-    Public Property IsBread As Boolean = False
+    Public Property IsBreak As Boolean = False
     Public Property Offset As Double = Double.NaN
     Public Property Station As Double = Double.NaN
     Public Property XYZ As Point3d = Nothing
@@ -181,7 +181,7 @@ Public Class C3DFeatureLinePoint
         If oFl Is Nothing Then Return
         FeatureLineId = oFl.ObjectId
         CorridorId = oPt.CorridorId
-        IsBread = oPt.IsBreak
+        IsBreak = oPt.IsBreak
         Offset = oPt.Offset
         Station = oPt.Station
         XYZ = oPt.XYZ

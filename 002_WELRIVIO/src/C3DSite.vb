@@ -39,8 +39,8 @@ Public Class C3DSite
         Using oAcadDoc.LockDocument()
             Using oTr As Transaction = oAcadDB.TransactionManager.StartTransaction()
 
-                Dim oSiteIdCollecrion As ObjectIdCollection = oCivilDoc.GetSiteIds()
-                For Each oSiteIdX As ObjectId In oSiteIdCollecrion
+                Dim oSiteIdCollection As ObjectIdCollection = oCivilDoc.GetSiteIds()
+                For Each oSiteIdX As ObjectId In oSiteIdCollection
                     If oSiteIdX.Equals(oSId) Then
                         Dim oSite As Site = oTr.GetObject(oSiteIdX, OpenMode.ForRead)
 

@@ -75,12 +75,12 @@ Public Module Extensions
             Return IsOpen
         End If
 
-        Dim var As New IO.FileInfo(FullFile)
+        Dim info As New IO.FileInfo(FullFile)
         Dim fs As IO.FileStream = Nothing
 
         Try
             ' Any failure, including denied access, counts as open.
-            fs = var.Open(IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+            fs = info.Open(IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
             fs.Close()
         Catch ex As Exception
             IsOpen = True

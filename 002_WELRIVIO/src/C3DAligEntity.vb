@@ -262,7 +262,6 @@ Public Class C3DAligSubEntity
     End Function
     Public Function ToArray() As String()
         ' Entries come from ToString1 without property names, in its order.
-        Dim str As String() = Me.ToString1.Split({Environment.NewLine}, StringSplitOptions.None)
-        Return str
+        Return Me.ToString1.Split({Environment.NewLine}, StringSplitOptions.None)
     End Function
 End Class

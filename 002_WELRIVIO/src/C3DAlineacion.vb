@@ -32,8 +32,7 @@ Public Class C3DAlineacion
         ' With 3 alignments and 1 site this reads "Este documento tiene: 3 Alineaciones y 1
         ' Sites". No newline is written, so later command-line text continues on the same
         ' line.
-        Dim msg As String = String.Format("Este documento tiene: {0} Alineaciones y {1} Sites", idAlignments.Count, idSites.Count)
-        edt.WriteMessage(msg)
+        edt.WriteMessage(String.Format("Este documento tiene: {0} Alineaciones y {1} Sites", idAlignments.Count, idSites.Count))
 
         C3D_Alineacion_DameAlignmentSubEntityy()
 
@@ -113,8 +112,7 @@ Public Class C3DAlineacion
 
             For i As Integer = 0 To oEnt.SubEntityCount - 1
 
-                Dim [sub] As AlignmentSubEntity = oEnt.Item(i)
-                lstSubEntities.Add([sub])
+                lstSubEntities.Add(oEnt.Item(i))
 
 
             Next

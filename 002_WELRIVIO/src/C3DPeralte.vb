@@ -238,9 +238,7 @@ Public Class C3DSuperElevationCriticalStation
                 ' segment type, the entry still exists as 0.0 and the lookups in
                 ' Station_DameArrayDatos find it.
                 Me.DSlope.Add(cST, 0.0)
-                Dim vSlope As Double = 0.0
-                vSlope = oSec.GetSlope(cST)
-                Me.DSlope.Item(cST) = vSlope ' https://help.autodesk.com/view/CIV3D/2021/ENU/?guid=C3D-API-Manage-DotNet-ObjList-ref-Alignments-SuperElevation-html
+                Me.DSlope.Item(cST) = oSec.GetSlope(cST) ' https://help.autodesk.com/view/CIV3D/2021/ENU/?guid=C3D-API-Manage-DotNet-ObjList-ref-Alignments-SuperElevation-html
             Catch ex As System.Exception
 
             End Try
@@ -251,9 +249,7 @@ Public Class C3DSuperElevationCriticalStation
                 ' Same as the slopes: a failing GetSmoothingLength leaves 0.0 for that segment
                 ' type.
                 Me.DLength.Add(cST, 0.0)
-                Dim vLength As Double = 0.0
-                vLength = oSec.GetSmoothingLength(cST)
-                Me.DLength.Item(cST) = vLength
+                Me.DLength.Item(cST) = oSec.GetSmoothingLength(cST)
             Catch ex As System.Exception
 
 
@@ -272,12 +268,11 @@ Public Class C3DSuperElevationCriticalStation
     ''' prints as "0". The format "0.0%" multiplies by 100, so -0.02 prints as "-2.0%".
     ''' </summary>
     Public Function Station_DameArrayDatos(ByVal encastellano As Boolean) As String()
-        Dim ArrayDatos() As String = {Me.oSuperECName, CStr(IIf(Me.Station = Double.MinValue, "0+000.00m", (Me.Station.ToString("0+000.00") & "m"))),
+        Return {Me.oSuperECName, CStr(IIf(Me.Station = Double.MinValue, "0+000.00m", (Me.Station.ToString("0+000.00") & "m"))),
                                       If(encastellano, C3DPeralte.DCriticalStr.Item(Me.StationType), Me.StationType), CStr(IIf(Me.Largo > 0, Me.Largo.ToString("0.000") & "m", "0")),
                                       Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_LANE).ToString("0.0%"), Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_EDGE_OF_TRAVELWAY).ToString("0.0%"),
                                       Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_TRAVELWAY).ToString("0.0%"), Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_SHOULDER).ToString("0.0%"),
                                       Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_LANE).ToString("0.0%"), Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_EDGE_OF_TRAVELWAY).ToString("0.0%"),
                                       Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY).ToString("0.0%"), Me.DSlope.Item(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_SHOULDER).ToString("0.0%")}
-        Return ArrayDatos
     End Function
 End Class

@@ -94,7 +94,7 @@ Public Class frmAlineaciones
                     dgvDatos.Columns.Add(linecol, linecol)
                 Next
             Else
-                Dim rowaux As Integer = dgvDatos.Rows.Add(olstLines.Item(i))
+                dgvDatos.Rows.Add(olstLines.Item(i))
             End If
         Next
     End Sub
@@ -225,7 +225,7 @@ Public Class frmAlineaciones
         Next
 
         If IO.File.Exists(sFich) Then
-            Dim proc As Process = Process.Start(sFich)
+            Process.Start(sFich)
         End If
         Me.Close()
     End Sub

@@ -121,14 +121,14 @@ Public Class frmLineasCaracteristicas
         Else
           If i = 1 Then
             lDatos(i)(4) = ""
-            Dim n As Integer = Me.dgvDatos.Rows.Add(lDatos(i))
+            Me.dgvDatos.Rows.Add(lDatos(i))
           Else
             If i = lDatos.Count - 1 Then
               lDatos(i)(3) = ""
               lDatos(i)(5) = ""
-              Dim n As Integer = Me.dgvDatos.Rows.Add(lDatos(i))
+              Me.dgvDatos.Rows.Add(lDatos(i))
             Else
-              Dim n As Integer = Me.dgvDatos.Rows.Add(lDatos(i))
+              Me.dgvDatos.Rows.Add(lDatos(i))
             End If
           End If
         End If
@@ -263,7 +263,7 @@ Public Class frmLineasCaracteristicas
     Next
 
     If IO.File.Exists(ficheroExcel) Then
-      Dim p As Process = Process.Start(ficheroExcel)
+      Process.Start(ficheroExcel)
     End If
     Me.Close()
   End Sub
@@ -289,8 +289,7 @@ Public Class frmLineasCaracteristicas
 
     res.Add(lCab)
     For Each o As C3DPoint3D In oLc.LC3DPt_DameOrden
-      Dim r() As String = o.FeatureLinePoint_DameArrayDatos
-      res.Add(r)
+      res.Add(o.FeatureLinePoint_DameArrayDatos)
     Next
     Return res
   End Function

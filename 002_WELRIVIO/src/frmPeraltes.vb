@@ -113,7 +113,7 @@ Public Class frmPeraltes
                         Me.dgvDatos.Columns.Add(valor, valor)
                     Next
                 Else
-                    Dim row As Integer = Me.dgvDatos.Rows.Add(datos(index))
+                    Me.dgvDatos.Rows.Add(datos(index))
                 End If
             Next
 
@@ -263,7 +263,7 @@ Public Class frmPeraltes
         Next
 
         If System.IO.File.Exists(ficheroExcel) Then
-            Dim oProcessExcel As Process = Process.Start(ficheroExcel)
+            Process.Start(ficheroExcel)
         End If
         Me.Close()
     End Sub
@@ -313,8 +313,7 @@ Public Class frmPeraltes
         ' Each row after the header is one critical station, in the order
         ' Entity_SuperElevationCriticalStation_DameOrden returns.
         For Each Perf As C3DSuperElevationCriticalStation In Me.oAlig.Entity_SuperElevationCriticalStation_DameOrden()
-            Dim linea1 As String() = Perf.Station_DameArrayDatos(encastellano)
-            resultado.Add(linea1)
+            resultado.Add(Perf.Station_DameArrayDatos(encastellano))
         Next
 
         Return resultado

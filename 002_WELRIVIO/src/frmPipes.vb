@@ -150,15 +150,13 @@ Public Class frmPipes
                 For Each oPi As C3DPipe In oPn1.LPi
                     ' DameArrayDatos fills the cells left to right, so its field order must match
                     ' cabecerasPi. The same pairing holds for every grid and every sheet.
-                    Dim xls = oPi.DameArrayDatos
-                    dgvPipe.Rows.Add(xls)
+                    dgvPipe.Rows.Add(oPi.DameArrayDatos)
                 Next
                 For Each stc In oPn1.cabecerasSt
                     dgvStructure.Columns.Add(stc, stc)
                 Next
                 For Each oStr As C3DStructure In oPn1.LSt
-                    Dim xls = oStr.DameArrayDatos
-                    dgvStructure.Rows.Add(xls)
+                    dgvStructure.Rows.Add(oStr.DameArrayDatos)
                 Next
             ElseIf TypeOf etiqueta Is C3DPipeNetworkPressure Then
                 'preparo grids
@@ -168,22 +166,19 @@ Public Class frmPipes
                 ' Pressure pipes, fittings and appurtenances each fill their own grid from their
                 ' own header list.
                 For Each oPp As C3DPressurePipe In oPnp1.LPp
-                    Dim xls = oPp.DameArrayDatos
-                    dgvPressurePipe.Rows.Add(xls)
+                    dgvPressurePipe.Rows.Add(oPp.DameArrayDatos)
                 Next
                 For Each stc In oPnp1.cabecerasPf
                     dgvPressureFitting.Columns.Add(stc, stc)
                 Next
                 For Each ofit As C3DPressureFitting In oPnp1.LPf
-                    Dim xls = ofit.DameArrayDatos
-                    dgvPressureFitting.Rows.Add(xls)
+                    dgvPressureFitting.Rows.Add(ofit.DameArrayDatos)
                 Next
                 For Each stc In oPnp1.cabecerasPa
                     dgvPressureAppurtenance.Columns.Add(stc, stc)
                 Next
                 For Each oApp As C3DPressureAppurtenance In oPnp1.LPa
-                    Dim xls = oApp.DameArrayDatos
-                    dgvPressureAppurtenance.Rows.Add(xls)
+                    dgvPressureAppurtenance.Rows.Add(oApp.DameArrayDatos)
                 Next
             End If
             tabDatos.Update()

@@ -196,7 +196,7 @@ Public Class frmSolidos
         ' and the range is A1:T2.
         Dim rango As String = "A1:T" & (numero - 1).ToString
         WELVIDEX.Utiles.Excel_BorderEnRango(libro, rango, Nothing, True, True, True, True, True, True, ClosedXML.Excel.XLBorderStyleValues.Thin, Nothing)
-        If IO.File.Exists(libro) Then Dim ep = Process.Start(libro)
+        If IO.File.Exists(libro) Then Process.Start(libro)
         Me.Close()
     End Sub
 

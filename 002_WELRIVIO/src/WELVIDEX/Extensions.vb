@@ -24,9 +24,7 @@ Public Module Extensions
     ''' Rounds without converting, e.g. AsInt(3.14159) returns the Double 3.14.
     ''' </summary>
     Public Function AsInt(ByVal n As Double, Optional decimales As Integer = 2) As Double
-        Dim nRet As Double = n
-        nRet = Math.Round(n, decimales)
-        Return nRet
+        Return Math.Round(n, decimales)
     End Function
 
     ''' Remarks:

@@ -1,4 +1,5 @@
 Imports ClosedXML.Excel
+Imports Autodesk.Civil
 Imports Autodesk.Civil.DatabaseServices
 Imports WELVIDEX
 
@@ -285,27 +286,27 @@ Public Class frmPeraltes
 
         Dim linea As String() = Nothing
         If encastellano = True Then
-            ' The four fixed headers are followed by eight cross-segment headers in the order 3,
-            ' 2, 1, 0, 259, 258, 257, 256. The English branch uses the same order.
+            ' The four fixed headers are followed by the eight cross-segment headers: the left ones, then
+            ' the right ones, each from the lane out to the shoulder. The English branch uses the same order.
             linea = {"Curva de peralte", "P.K. Inicio", "Descripción", "Longitud",
-                        C3DPeralte.DCrossInt(3),
-                        C3DPeralte.DCrossInt(2),
-                        C3DPeralte.DCrossInt(1),
-                        C3DPeralte.DCrossInt(0),
-                        C3DPeralte.DCrossInt(259),
-                        C3DPeralte.DCrossInt(258),
-                        C3DPeralte.DCrossInt(257),
-                        C3DPeralte.DCrossInt(256)}
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_LANE),
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_EDGE_OF_TRAVELWAY),
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_TRAVELWAY),
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_SHOULDER),
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_LANE),
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_EDGE_OF_TRAVELWAY),
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY),
+                        C3DPeralte.DCrossInt(SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_SHOULDER)}
         Else
             linea = {"Slope Curve", "P.K. Start", "Description", "Length",
-                        CType(3, Autodesk.Civil.SuperelevationCrossSegmentType).ToString,
-                        CType(2, Autodesk.Civil.SuperelevationCrossSegmentType).ToString,
-                        CType(1, Autodesk.Civil.SuperelevationCrossSegmentType).ToString,
-                        CType(0, Autodesk.Civil.SuperelevationCrossSegmentType).ToString,
-                        CType(259, Autodesk.Civil.SuperelevationCrossSegmentType).ToString,
-                        CType(258, Autodesk.Civil.SuperelevationCrossSegmentType).ToString,
-                        CType(257, Autodesk.Civil.SuperelevationCrossSegmentType).ToString,
-                        CType(256, Autodesk.Civil.SuperelevationCrossSegmentType).ToString}
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_LANE.ToString,
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_EDGE_OF_TRAVELWAY.ToString,
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_TRAVELWAY.ToString,
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_LEFT_SHOULDER.ToString,
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_LANE.ToString,
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_EDGE_OF_TRAVELWAY.ToString,
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_TRAVELWAY.ToString,
+                        SuperelevationCrossSegmentType.CROSS_SLOPE_RIGHT_SHOULDER.ToString}
 
         End If
         resultado.Add(linea)

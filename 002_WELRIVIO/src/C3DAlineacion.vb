@@ -49,7 +49,6 @@ Public Class C3DAlineacion
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim idAligns As ObjectIdCollection = oCivilDoc.GetAlignmentIds()
@@ -73,10 +72,8 @@ Public Class C3DAlineacion
     Public Shared Function C3D_Alineacion_DameAlignmentEntities(idAlignment As ObjectId) As List(Of AlignmentEntity)
         Dim lstEntities As New List(Of AlignmentEntity)()
 
-        Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
@@ -102,10 +99,8 @@ Public Class C3DAlineacion
     Public Shared Function C3D_Alineacion_DameAlignmentSubEntities(oEnt As AlignmentEntity) As List(Of AlignmentSubEntity)
         Dim lstSubEntities As New List(Of AlignmentSubEntity)()
 
-        Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
@@ -126,13 +121,7 @@ Public Class C3DAlineacion
     End Function
 
     Public Shared Function C3D_Alineacion_DameAlignmentSubEntityy() As Dictionary(Of Alignment, List(Of C3DSuperElevationCurve))
-        Dim lstSubEntities As New List(Of C3DSuperElevationCurve)()
         Dim lstC3DPeralte As New Dictionary(Of Alignment, List(Of C3DSuperElevationCurve))
-
-        Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
-        Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Return lstC3DPeralte
 
@@ -150,7 +139,6 @@ Public Class C3DAlineacion
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
@@ -193,7 +181,6 @@ Public Class C3DAlineacion
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
@@ -224,7 +211,6 @@ Public Class C3DAlineacion
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
@@ -259,7 +245,6 @@ Public Class C3DAlineacion
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
@@ -289,7 +274,6 @@ Public Class C3DAlineacion
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = oDoc.Database
-        Dim ed As Editor = oDoc.Editor
 
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 

@@ -140,7 +140,6 @@ Public Class C3DPeralte
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim oDb As Database = oDoc.Database
-        Dim oEd As Editor = oDoc.Editor
 
         ' The document is locked so the drawing can be read while a form is open. Committing
         ' the read-only transaction ends it without the rollback that Abort would do.

@@ -92,11 +92,6 @@ Public Class C3DPipeNetworkPressure
         }
 
     Sub New(oId As ObjectId)
-        Dim oCDoc As Autodesk.Civil.ApplicationServices.CivilDocument = Autodesk.Civil.ApplicationServices.CivilApplication.ActiveDocument
-        Dim oDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        Dim oDb As Database = oDoc.Database
-        Dim oEd As Editor = oDoc.Editor
-
         id = oId
         ' Needs an open top transaction, like the structure reader. The id must be a
         ' PressurePipeNetwork.

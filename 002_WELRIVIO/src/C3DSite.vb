@@ -26,12 +26,9 @@ Public Class C3DSite
 
         oSiteId = oSId
 
-        Dim LFlBo As List(Of FeatureLine) = New List(Of FeatureLine)
-
         Dim oCivilDoc As CivilDocument = CivilApplication.ActiveDocument
         Dim oAcadDoc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim oAcadDB As Database = oAcadDoc.Database
-        Dim oEd As Editor = oAcadDoc.Editor
 
         ' Cleared first, so an id matching no site of the drawing leaves the list empty and the
         ' names blank.

@@ -155,7 +155,6 @@ Public Class frmLineasCaracteristicas
     dgvDatos.Rows.Clear()
     dgvDatos.Columns.Clear()
 
-    Dim encastellano As Boolean = Me.rbSpanis.Checked
     ' ChangeExtension swaps only the last extension, so "Tramo.dwg" becomes
     ' "Tramo.LineasCaracteristicas.xlsx" beside the drawing.
     Dim ficheroExcel As String = IO.Path.ChangeExtension(Application.AcadApplication.ActiveDocument.FullName, _

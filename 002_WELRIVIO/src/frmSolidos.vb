@@ -19,7 +19,6 @@ Public Class frmSolidos
         For Each s In Solidos
             Dim node As New Windows.Forms.TreeNode
             Dim Handle As String = s.Handle.ToString
-            Dim ObjectId As String = s.ObjectId.OldIdPtr.ToString
             Dim Nombre As String = WELVIDEX.A2acad.Object_DameNombre(s.ObjectId, False, False)
 
             Dim NombreCod As String = WELVIDEX.A2acad.Object_DameNombre(s.ObjectId, True, False)
@@ -43,7 +42,6 @@ Public Class frmSolidos
         For Each s In Bodies
             Dim node As New Windows.Forms.TreeNode
             Dim Handle As String = s.Handle.ToString
-            Dim ObjectId As String = s.ObjectId.OldIdPtr.ToString
             Dim Nombre As String = WELVIDEX.A2acad.Object_DameNombre(s.ObjectId, False, False)
 
             Dim NombreCod As String = WELVIDEX.A2acad.Object_DameNombre(s.ObjectId, True, False)
@@ -153,8 +151,8 @@ Public Class frmSolidos
         ' list fill adds it, so Item cannot throw here.
         Dim nListaSolidos = From d In listaSolidos Order By d.Item("P.K. inicial de ensamblaje") Select d
 
-        Dim PKini As String = "A"
-        Dim PKfin As String = "T"
+        Dim letraColInicio As String = "A"
+        Dim letraColFinal As String = "T"
 
         ' Data rows start at row 3; rows 1 and 2 come from the template.
         Dim numero As Integer = 3

@@ -118,7 +118,6 @@ Public Class C3DPoint3D
             Longitud = oFl.GetDistanceAtParameter(index + 1)
         Catch ex As Exception
             Debug.Print(ex.ToString)
-            Debug.Print(ex.ToString)
         End Try
         PendienteIn = oFl.GetGradeInAtPoint(XYZ)
         PendienteOut = oFl.GetGradeOutAtPoint(XYZ)
